@@ -1,0 +1,540 @@
+Imports System.Xml
+
+Partial Public Class ChartForm
+    Inherits System.Windows.Forms.Form
+
+    Private Sub LoadChartData2(ByVal sender As System.Object, ByVal e As System.EventArgs)
+        Dim SecInt As Integer
+        Dim k As Integer = 0
+        Dim CaseTimeXMLTmp As Date = DateTime.Today, ListBox1Test As New ArrayList, DA1TT As New ArrayList, DA1TT2 As New ArrayList, CmbSbj As New ArrayList
+        DA1TT.Clear()
+        DA1TT2.Clear()
+        ListBox1Test.Clear()
+        CmbSbj.Clear()
+        Dim xnuminst As Integer = 0
+
+        SecInt = 2 'num of rows
+        Try
+            _xmlDoc.Load("LicAndSettings.xml")
+            Dim nodeListxTest As XmlNodeList = _xmlDoc.GetElementsByTagName("INSTR")
+            Dim nodexTest As XmlNode
+
+            For Each nodexTest In nodeListxTest
+                ListBox1Test.Add(nodexTest("NAME").InnerText)
+                k = 1
+            Next
+            If k = 0 Then
+                MsgBox("There are no instruments to export data from.", MsgBoxStyle.Information)
+                Exit Sub
+            End If
+            news = 0
+            Timer1.Enabled = False
+            Timer2.Enabled = False
+            Timer3.Enabled = False
+            Timer4.Enabled = False
+            Timer5.Enabled = False
+            Label3.Visible = False
+            XyChartNETCtl.Enabled = False
+
+            With Me.ToolStripStatusLabel1
+                If ToolStripProgressBar1.Visible = 0 Then
+                    .Width = (Me.ClientRectangle.Width + 300) / 2 - ToolStripProgressBar1.Width + 50
+                Else
+                    .Width = Me.ClientRectangle.Width / 2 + 150
+                End If
+
+            End With
+            Dim ss As Integer
+            With XyChartNETCtl
+                .NumProfiles = ListBox1Test.Count
+                .NumXScales = 1
+                .NumYScales = 1
+                .YStacking = False
+                .Title.Label = "" & ArrayList1.Item(5)
+
+                .XAxis(0).Scale.Label = "" & ArrayList1.Item(6)
+                .XAxis(0).Scale.FormatStyle = XYChartNet.XYChartNETCtl.FormatStyles.dateTime4
+                .XAxis(0).Scale.ScaleMode = XYChartNet.XYChartNETCtl.ScaleModes.Date_ScaleMode
+
+                .YAxis(0).Scale.ScaleMode = XYChartNet.XYChartNETCtl.ScaleModes.Automatic
+                .YAxis(0).Scale.LabelVertical = "" & ArrayList1.Item(7)
+
+                For ss = 0 To ListBox1Test.Count - 1 Step 1
+                    .Profile(ss).NumSamples = SecInt
+                Next
+
+                For ss = 0 To ListBox1Test.Count - 1 Step 1
+                    .Profile(ss).Label = ListBox1Test.Item(ss)
+                Next
+
+                For ss = 0 To ListBox1Test.Count - 1 Step 1
+                    .Profile(ss).LineWidth = XYChartNet.XYChartNETCtl.WidthOptions.Thin3
+                Next
+
+                Dim i = 0
+                Dim RandomClass As New Random
+                Dim LineColors() As Object = {"red", "purple", "brown", "black", "skyblue", "lightgreen", "violetered", "orangered", "yellow", "plum", "green", "sienna", "gold", "beige", "magenta", "olive", "ForestGreen", "SlateBlue", "steelblue", "ivory", "bisque", "khaki", "coral", "lavender", "crimson", "maroon", "goldablet"}
+
+                For i = 0 To ListBox1Test.Count - 1 Step 1
+                    If i < 27 Then
+                        .Profile(i).LineColor = Color.FromName(LineColors(i))
+                    Else
+                        .Profile(i).LineColor = Color.FromArgb(255, RandomClass.Next(0, 255), RandomClass.Next(0, 255), RandomClass.Next(0, 255))
+                    End If
+                Next i
+
+                Erase DataArray
+                ReDim DataArray(0 To .Profile(0).NumSamples - 0, 0 To 2 * .NumProfiles - 1)
+            End With
+
+            ToolStripStatusLabel2.Text = ""
+            ToolStripProgressBar2.Minimum = 0
+            ToolStripProgressBar2.Maximum = 100
+            ToolStripProgressBar2.Value = 0
+            ToolStripProgressBar2.Visible = 1
+
+            Dim ik As Integer = 0, r As Integer = 0
+            _xmlDoc.Load("LicAndSettings.xml")
+            Dim nodeListTest As XmlNodeList = _xmlDoc.GetElementsByTagName("INSTR")
+            Dim nodeTest As XmlNode
+            Dim IA1, BA, ctrl, ccol, ctrt, BB
+            For Each nodeTest In nodeListTest
+
+                ToolStripProgressBar2.Value = (r / ListBox1Test.Count) * 100
+                BA = nodeTest("PAR").InnerText
+                ctrt = nodeTest("CMENT").InnerText
+                ctrl = nodeTest("PNAM").InnerText
+                ccol = nodeTest("COL").InnerText
+                Dim sr As String() = ctrt.Split("/")
+                Try
+                    CaseTimeXMLTmp = CDate(sr(2) & "," & sr(0) & "," & sr(1))
+                Catch ex As Exception
+                    CaseTimeXMLTmp = CDate(Date.Today.Year & "," & Date.Today.Month & "," & Date.Today.Day)
+                End Try
+                IA1 = nodeTest("UNI").InnerText
+
+                DataArray(0, ik) = 0
+                DataArray(0, ik + 1) = 0
+                Select Case PriceHistory.LoadRecentBars(BA, 10)
+                    Case 200
+                        BB = PriceHistory.GetCount()
+                        Try
+                            IA1 = Math.Abs((CDate(PriceHistory.GetDate(BB - 1))).ToOADate - CaseTimeXMLTmp.ToOADate) + 1
+                            Dim CB1 = PriceHistory.GetClose(BB - 1)
+                            BA = PriceHistory.GetPreviousOpen()
+                            Dim CA1
+                            If IA1 = 1 Then
+                                CA1 = Math.Round(((CB1 - BA) / BA), 3) * 100
+                            Else
+                                CA1 = Math.Round(((CB1 - ccol) / ccol), 3) * 100
+                            End If
+                            DataArray(1, ik) = IA1
+                            DataArray(1, ik + 1) = CA1
+
+                        Catch ex As Exception
+                            IA1 = 1
+                            DataArray(1, ik) = 1
+                            DataArray(1, ik + 1) = 0
+                        End Try
+                    Case Else
+                        DataArray(1, ik) = 1
+                        DataArray(1, ik + 1) = 0
+                End Select
+                ik = ik + 2
+                r = r + 1
+            Next
+            ClearListSelections()
+            ContextMenuStrip1.Items(0).Enabled = False
+            ContextMenuStrip1.Items(1).Enabled = False
+            ContextMenuStrip1.Items(2).Enabled = False
+            ContextMenuStrip1.Items(3).Enabled = False
+            ContextMenuStrip1.Items(5).Enabled = False
+            ContextMenuStrip1.Items(6).Enabled = False
+
+            XyChartNETCtl.Enabled = True
+
+            ToolStripProgressBar2.Value = 100
+            ToolStripProgressBar2.Visible = 0
+
+            ToolStripStatusLabel2.Text = "" & Now.ToLocalTime
+            XyChartNETCtl.ChartData = DataArray
+            XyChartNETCtl.Refresh()
+
+            Label1.Visible = False
+            Label2.Visible = False
+            Label4.Visible = False
+            FlowLayoutPanel1.Visible = False
+            FlowLayoutPanel2.Visible = False
+
+            XyChartNETCtl.BringToFront()
+            tabletop = 0
+            ApplyPanelLayout(1)
+
+            Timer1.Enabled = False
+            Timer2.Enabled = False
+            Timer3.Enabled = False
+            Timer4.Enabled = False
+            Timer5.Enabled = False
+
+        Catch ex As Exception
+            MsgBox("Error, failed to export data!", MsgBoxStyle.Exclamation)
+            ToolStripProgressBar2.Value = 100
+            ToolStripProgressBar2.Visible = 0
+            ContextMenuStrip2.Items(6).Enabled = False
+        End Try
+
+    End Sub
+
+    Private Sub OnDiClick(ByVal sender As System.Object, ByVal e As System.EventArgs)
+
+        OpenDetailsView(Me, e)
+
+    End Sub
+
+    Private Sub OnDxClick(ByVal sender As System.Object, ByVal e As System.EventArgs)
+
+        LoadReport(Me, e)
+
+    End Sub
+
+    Private Sub OnDjClick(ByVal sender As System.Object, ByVal e As System.EventArgs)
+
+        OpenSummaryView(Me, e)
+
+    End Sub
+
+    Private Sub DisableGridAndReload(ByVal sender As System.Object, ByVal e As System.EventArgs)
+
+        DataGridView1.Enabled = False
+        LoadReport2(Me, e)
+
+    End Sub
+
+    Private Sub OnDkClick(ByVal sender As System.Object, ByVal e As System.EventArgs)
+
+        OpenListView(Me, e)
+
+    End Sub
+
+    Private Sub OnDnClick(ByVal sender As System.Object, ByVal e As System.EventArgs)
+
+        OpenNotesView(Me, e)
+
+    End Sub
+
+    Private Sub OnDpClick(ByVal sender As System.Object, ByVal e As System.EventArgs)
+
+        OpenOptionsView(Me, e)
+
+    End Sub
+
+    Private Sub OnEaClick(ByVal sender As System.Object, ByVal e As System.EventArgs)
+
+        LoadQuotes(Me, e)
+
+    End Sub
+
+    Private Sub OnDqClick(ByVal sender As System.Object, ByVal e As System.EventArgs)
+
+        RefreshChart(Me, e)
+
+    End Sub
+
+    Private Sub OnEnClick(ByVal sender As System.Object, ByVal e As System.EventArgs)
+
+        LoadChartData(Me, e)
+
+    End Sub
+
+    Private Sub OnEmClick(ByVal sender As System.Object, ByVal e As System.EventArgs)
+
+        BuildChart(Me, e)
+
+    End Sub
+
+    Private Sub OnFrClick(ByVal sender As System.Object, ByVal e As System.EventArgs)
+
+        LoadReport2(Me, e)
+
+    End Sub
+
+    Private Sub OnLoadChartDataClick(ByVal sender As System.Object, ByVal e As System.EventArgs)
+
+        LoadChartData2(Me, e)
+
+    End Sub
+
+    Private Sub HandleEfScroll(ByVal sender As System.Object, ByVal e As System.EventArgs)
+
+        PlotOneMonth(Me, e)
+        HScrollBar1.Value = 100 - _dayCount / 5
+
+    End Sub
+
+    Private Sub HandleEgScroll(ByVal sender As System.Object, ByVal e As System.EventArgs)
+
+        PlotThreeMonths(Me, e)
+        HScrollBar1.Value = 100 - _dayCount / 5
+
+    End Sub
+
+    Private Sub HandleEhScroll(ByVal sender As System.Object, ByVal e As System.EventArgs)
+
+        PlotSixMonths(Me, e)
+        HScrollBar1.Value = 100 - _dayCount / 5
+
+    End Sub
+
+    Private Sub HandleEiScroll(ByVal sender As System.Object, ByVal e As System.EventArgs)
+
+        PlotOneYear(Me, e)
+        HScrollBar1.Value = 100 - _dayCount / 5
+
+    End Sub
+
+    Private Sub HandleEjScroll(ByVal sender As System.Object, ByVal e As System.EventArgs)
+
+        PlotTwoYears(Me, e)
+        HScrollBar1.Value = 0
+
+    End Sub
+
+    Private Sub SelectModeTwo(ByVal sender As System.Object, ByVal e As System.EventArgs)
+
+        If intra = 1 Then
+            BuildChart(2, nodintra, 1, 0)
+        Else
+            ConfigureChart(2)
+        End If
+
+    End Sub
+
+    Private Sub SelectModeThree(ByVal sender As System.Object, ByVal e As System.EventArgs)
+
+        If intra = 1 Then
+            BuildChart(3, nodintra, 1, 0)
+        Else
+            ConfigureChart(3)
+        End If
+
+    End Sub
+
+    Private Sub SelectModeFour(ByVal sender As System.Object, ByVal e As System.EventArgs)
+
+        If intra = 1 Then
+            BuildChart(4, nodintra, 1, 0)
+        Else
+            ConfigureChart(4)
+        End If
+
+    End Sub
+
+    Private Sub SelectModeFive(ByVal sender As System.Object, ByVal e As System.EventArgs)
+
+        If intra = 1 Then
+            BuildChart(5, nodintra, 1, 0)
+        Else
+            ConfigureChart(5)
+        End If
+
+    End Sub
+
+    Private Sub SelectModeSix(ByVal sender As System.Object, ByVal e As System.EventArgs)
+
+        If intra = 1 Then
+            BuildChart(6, nodintra, 1, 0)
+        Else
+            ConfigureChart(6)
+        End If
+
+    End Sub
+
+    Private Sub SelectModeSeven(ByVal sender As System.Object, ByVal e As System.EventArgs)
+
+        If intra = 1 Then
+            BuildChart(7, nodintra, 1, 0)
+        Else
+            ConfigureChart(7)
+        End If
+
+    End Sub
+
+    Private Sub SelectModeEight(ByVal sender As System.Object, ByVal e As System.EventArgs)
+
+        If intra = 1 Then
+            BuildChart(8, nodintra, 1, 0)
+        Else
+            ConfigureChart(8)
+        End If
+
+    End Sub
+
+    Private Sub SelectModeNine(ByVal sender As System.Object, ByVal e As System.EventArgs)
+
+        If intra = 1 Then
+            BuildChart(9, nodintra, 1, 0)
+        Else
+            ConfigureChart(9)
+        End If
+
+    End Sub
+
+    Public Function ApplyPanelLayout(ByVal ModeNumber As Integer)
+
+        Try
+            ToolStrip2.BackColor = Color.FromArgb(211, 211, 211)
+            Panel1.BackColor = Color.FromArgb(211, 211, 211)
+
+            Select Case ModeNumber
+
+                Case 1
+                    ToolStripButton10.Enabled = False
+                    ToolStripButton12.Enabled = False
+                    ToolStripButton15.Enabled = False
+                    ToolStripButton14.Enabled = False
+
+                    ToolStripDropDownButton1.Enabled = False
+                    ToolStripDropDownButton2.Enabled = False
+
+                    Panel1.Left = ListBox1.Left + ListBox1.Width + 230
+                    Panel1.BringToFront()
+                Case 2
+                    ToolStripButton10.Enabled = True
+                    ToolStripButton12.Enabled = True
+                    ToolStripButton15.Enabled = True
+                    ToolStripButton14.Enabled = True
+
+                    ToolStripDropDownButton1.Enabled = True
+                    ToolStripDropDownButton2.Enabled = True
+                    Panel1.Left = ListBox1.Left + ListBox1.Width + 230
+                    Panel1.BringToFront()
+                Case 3
+                    ToolStripButton10.Enabled = False
+                    ToolStripButton12.Enabled = False
+                    ToolStripButton15.Enabled = False
+                    ToolStripButton14.Enabled = False
+
+                    ToolStripDropDownButton1.Enabled = False
+                    ToolStripDropDownButton2.Enabled = False
+                    Panel1.Left = ListBox1.Left + ListBox1.Width + 230
+                    XyChartNETCtl.Enabled = False
+                    DataGridView2.Enabled = False
+                    Panel1.BringToFront()
+            End Select
+
+
+            Panel1.Width = Me.ClientRectangle.Width - Panel1.Left - 10 - ListBox5.Width - 15
+
+        Catch ex As Exception
+
+        End Try
+
+    End Function
+
+    Private Sub LoadExchangeFile(ByVal sender As System.Object, ByVal e As System.EventArgs)
+
+        Dim foundIndex As Object = Nothing
+        Dim lineyyy As String(), jk As Integer = 0, kj As Integer = 0
+
+        Try
+
+            FileOpen(1, exchange, OpenMode.Input)
+            Do Until EOF(1) = True
+
+                lineyyy = LineInput(1).Split(Chr(44))
+
+                If String.Equals(ToolStripTextBox1.Text, lineyyy(1)) = True Then
+                    foundIndex = jk
+                    kj = 1
+                    Exit Do
+                End If
+
+                jk = jk + 1
+            Loop
+
+            FileClose(1)
+
+            If kj = 1 Then
+                ToolStripTextBox1.Text = ""
+                ListBox1.SelectedIndex = foundIndex
+            Else
+                Form2.TextBox1.Text = ToolStripTextBox1.Text
+                Form2.exch = ComboBox1.SelectedItem
+                Form2.Show()
+                Form2.BringToFront()
+            End If
+        Catch ex As Exception
+            FileClose(1)
+        End Try
+
+    End Sub
+
+    Private Sub ClearSearchBox(ByVal sender As System.Object, ByVal e As System.EventArgs)
+
+        ToolStripTextBox1.ForeColor = Color.Black
+        ToolStripTextBox1.Text = Nothing
+
+    End Sub
+
+    Private Sub OnSearchKeyDown(ByVal sender As System.Object, ByVal e As System.Windows.Forms.KeyEventArgs)
+
+        If e.KeyCode = Keys.Enter Then
+
+            LoadExchangeFile(Me, e)
+
+        End If
+    End Sub
+
+    Private Sub RefreshThenOnEa(ByVal sender As System.Object, ByVal e As System.EventArgs)
+
+        Try
+
+            ClearListSelections()
+            LoadQuotes(Me, e)
+
+        Catch ex As Exception
+
+        End Try
+
+    End Sub
+
+    Private Sub RefreshThenOnDx(ByVal sender As System.Object, ByVal e As System.EventArgs)
+
+        Try
+
+            ClearListSelections()
+            LoadReport(Me, e)
+
+        Catch ex As Exception
+
+        End Try
+
+    End Sub
+
+    Private Sub RefreshThenOnEn(ByVal sender As System.Object, ByVal e As System.EventArgs)
+
+        Try
+
+            ClearListSelections()
+            LoadChartData(Me, e)
+
+        Catch ex As Exception
+
+        End Try
+
+    End Sub
+
+    Private Sub RefreshThenOnFa(ByVal sender As System.Object, ByVal e As System.EventArgs)
+
+        Try
+
+            ClearListSelections()
+            LoadChannels(Me, e)
+
+        Catch ex As Exception
+
+        End Try
+
+    End Sub
+
+End Class

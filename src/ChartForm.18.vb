@@ -1,0 +1,117 @@
+Imports System.Xml
+
+Partial Public Class ChartForm
+    Inherits System.Windows.Forms.Form
+
+    Private Sub OnSymbolSelected(ByVal sender As System.Object, ByVal e As System.EventArgs)
+        Try
+            Dim selectedline As String = ComboBox1.SelectedItem
+            _xmlDoc.Load(My.Resources.s49658468)
+            Dim xnlist As XmlNodeList = _xmlDoc.GetElementsByTagName(My.Resources.COUNTRY)
+            For Each xn As XmlNode In xnlist
+
+                If String.Equals(selectedline, xn.Item(My.Resources.COUNTRY1).InnerText) Then
+                    exchange = xn.Item(My.Resources.NAME_EXCHANGE).InnerText
+                    Exit For
+                End If
+            Next
+            stocksymbol.Clear()
+            stockname.Clear()
+            ListBox1.Items.Clear()
+            ToolStripTextBox1.AutoCompleteCustomSource.Clear()
+            Dim autoc As New AutoCompleteStringCollection
+
+            Dim linedta As String
+            Dim linearray() As String
+            FileOpen(1, exchange, OpenMode.Input)
+            Do Until EOF(1)
+                linedta = LineInput(1)
+                linearray = linedta.Split(",")
+
+                If linearray(0) <> My.Resources.COUNTRY Then
+
+                    ListBox1.Items.Add(linearray(0))
+                    stocksymbol.Add(linearray(0))
+                    stockname.Add(linearray(1))
+                    autoc.Add(linearray(1))
+                Else
+                    MsgBox(My.Resources.File1 & exchange & My.Resources.File2, MsgBoxStyle.Critical)
+                    End
+                End If
+            Loop
+            ToolStripTextBox1.AutoCompleteCustomSource = autoc
+            FileClose(1)
+            XyChartNETCtl.Focus()
+            Dim msergarb As MsgBoxResult = MsgBox(My.Resources.Messarbref1 & selectedline & My.Resources.Messarbref2, MsgBoxStyle.YesNoCancel + MsgBoxStyle.Question)
+            If msergarb = MsgBoxResult.Yes Then
+                _xmlDoc.Load(My.Resources.s49658468)
+                Dim scripts As XmlNodeList = _xmlDoc.GetElementsByTagName(My.Resources.SCRIPT)
+                For Each nx As XmlNode In scripts
+                    If nx.Item(My.Resources.IS_ACTIVE).InnerText = 1 Then
+                        nx.Item(My.Resources.IS_ACTIVE).InnerText = 0
+                    End If
+                Next
+                _xmlDoc.Save(My.Resources.s49658468)
+                For Each nx As XmlNode In scripts
+                    If String.Equals(selectedline, nx.Item(My.Resources.COUNTRY1).InnerText) Then
+                        nx.Item(My.Resources.IS_ACTIVE).InnerText = 1
+                        Exit For
+                    End If
+                Next
+                _xmlDoc.Save(My.Resources.s49658468)
+                _xmlDoc.Load(My.Resources.s49658468)
+                Dim elements As XmlNodeList = _xmlDoc.GetElementsByTagName(My.Resources.SCRIPT)
+                If elements.Count > 0 Then
+                    MsgBox(My.Resources.Resemark1, MsgBoxStyle.Information)
+                Else
+                    MsgBox(My.Resources.Resemark1, MsgBoxStyle.Information)
+                    Form2.Show()
+                    Form2.TabControl1.SelectTab(3)
+                End If
+            ElseIf msergarb = MsgBoxResult.No Then
+                Exit Sub
+            ElseIf msergarb = MsgBoxResult.Cancel Then
+                Exit Sub
+            End If
+
+        Catch ex As Exception
+        End Try
+
+    End Sub
+
+    Private Sub OnRowPostPaint(ByVal sender As Object, ByVal e As System.Windows.Forms.DataGridViewRowPostPaintEventArgs)
+        Try
+            Dim annotationseriesdta As String = DataGridView1.Rows(e.RowIndex).Cells(2).Value
+            If annotationseriesdta <> My.Resources.COUNTRY2 Then
+                Dim g As Graphics = e.Graphics
+                Dim x As Integer = e.RowBounds.X + DataGridView1.RowHeadersWidth / 6
+                Dim y As Integer = e.RowBounds.Y + (DataGridView1.Rows(e.RowIndex).Height - 16) / 2
+                g.DrawIcon(My.Resources.ChartIcon, x, y)
+            End If
+            DataGridView1.RowHeadersDefaultCellStyle.Padding = New Padding(3)
+        Catch ex As Exception
+        End Try
+
+    End Sub
+
+    Private Sub OnChannelOpenClicked(ByVal sender As Object, ByVal e As System.EventArgs)
+        Try
+            If news = 1 Then
+                WebBrowser1.Stop()
+            End If
+            Dim defaultdta As String = My.Resources.s164562
+            _xmlDoc.Load(My.Resources.s49658468)
+            Dim elements As XmlNodeList = _xmlDoc.GetElementsByTagName(My.Resources.DEFAULT)
+            For Each elem As XmlNode In elements
+                defaultdta = elem.Item(My.Resources.PARAMETER_NAME).InnerText
+            Next
+            If defaultdta <> My.Resources.s164562 Then
+                Form7.defchannel = defaultdta
+            End If
+            Form7.dbase = My.Resources.DEFAULT
+            Form7.Show()
+        Catch ex As Exception
+        End Try
+    End Sub
+
+End Class
