@@ -41,7 +41,7 @@ Partial Public Class ChartForm
             ToolStripButton2.Enabled = False
 
             If newsdate.Count > 1 Then
-                For Each d In titlelist
+                For Each d As Object In titlelist
                     newsItems.Add(New NewsItem(newsdate.Item(v), d))
                     v = v + 1
                 Next

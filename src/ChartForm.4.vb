@@ -3,8 +3,7 @@ Imports System.Text.RegularExpressions
 Partial Public Class ChartForm
     Inherits System.Windows.Forms.Form
 
-    Dim franklin, franklin1, fastoc, slowstoc, rsindex, rsindex1, aroos, aroos1, macdata, macsig, mfindex,
-        mfindex1, prate, prate1, cmflow, cmflow1 As Double
+    Dim franklin As Double
 
     Function RefreshQuotes()
 
