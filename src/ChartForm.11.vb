@@ -79,7 +79,7 @@ Partial Public Class ChartForm
             DataGridView1.CurrentCell.Selected = False
 
             DataGridView1.Rows(n).Cells(9).Value = ""
-            DataGridView1.Rows(n).Cells(10).Value = negative
+            DataGridView1.Rows(n).Cells(10).Value = CStr(negative)
             DataGridView1.Rows(n + 1).Cells(9).Value = "%"
             DataGridView1.Rows(n + 1).Cells(10).Value = (Math.Round(((negative / money) * 100), 1) & "$")
 
