@@ -281,9 +281,9 @@ Partial Class ChartForm
     Private cmflow As Double
     Private cmflow1 As Double
     ''' <summary>
-    ''' Both start at 0, so any division by them before they are set raises DivideByZeroException.
+    ''' _dayCount, the number of days the chart shows, starts at numdata; nodintra starts at 0.
     ''' </summary>
-    Private _dayCount As Integer
+    Private _dayCount As Integer = numdata
     Private nodintra As Integer
     ''' <summary>
     ''' This field has no initializer and holds Nothing until assigned, unlike the Object fields
