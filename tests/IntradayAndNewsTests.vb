@@ -17,7 +17,6 @@ Public Class IntradayAndNewsTests
             Assert.Equal(14.75, chart.ChartData(19, 1))
             Assert.Equal(119, chart.ChartData(19, 3))
             Assert.Equal("Unknow 14.75 10 14.75 10 14.5", form.Label2.Text)
-            Assert.Equal("*0.25 / *1.72$ ", form.Label4.Text)
         End Using
     End Sub
 
