@@ -5,7 +5,7 @@ Module MacdIndicator
     Private macdlist As New ArrayList, signal9 As New ArrayList
     Public Function ComputeMacd()
         Try
-            Dim i, e, m As Integer
+            Dim i, e As Integer, m As Double
             Dim g, l As Object
             i = 0
             e = 0

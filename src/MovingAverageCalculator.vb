@@ -12,8 +12,8 @@ Module MovingAverageCalculator
         Dim i As Integer = 1
         Dim total As Integer = 0
         Dim totalplace As Double = 2 / (emaLength + 1)
-        Dim mawma As Integer = 0
-        Dim total2 As Integer = 0
+        Dim mawma As Double = 0
+        Dim total2 As Double = 0
         Dim roll1 As Object
         Dim roll As Integer = 0
         Dim frankarray As New ArrayList

@@ -53,7 +53,7 @@ Module RsiModule
                     ' With no averaged loss, rs is stored as 0, which the conversion below turns
                     ' into an RSI of 0; the zero seeds do the same.
                     If (avg_minus_value <> 0) Then
-                        Dim rs = avg_gain_value / avg_minus_value
+                        Dim rs = avg_gain_value / -avg_minus_value
                         rsi_list.Add(rs)
                     Else
                         rsi_list.Add(0)

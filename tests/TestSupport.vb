@@ -20,7 +20,7 @@ Module TestSupport
             If day.DayOfWeek <> DayOfWeek.Saturday AndAlso day.DayOfWeek <> DayOfWeek.Sunday Then dates.Insert(0, day)
             day = day.AddDays(-1)
         End While
-        Return dates.Select(Function(d, i) New Object() {d, close(i) - 0.5, close(i) + 1, close(i) - 1, close(i), 1000 + 10 * i}).ToList()
+        Return dates.Select(Function(d, i) New Object() {d, close(i) - 0.5, close(i) + 1, close(i) - 3, close(i), 1000 + 10 * i}).ToList()
     End Function
 
     Sub WriteFile(ByVal folder As String, ByVal subfolder As String, ByVal name As String, ByVal text As String)
