@@ -130,13 +130,13 @@ Partial Public Class ChartForm
             DataGridView1.CurrentCell.Selected = False
 
             DataGridView1.Rows(i).Cells(9).Value = StringDecoder.DecodeString(" ")
-            DataGridView1.Rows(i).Cells(10).Value = CStr(n)
+            DataGridView1.Rows(i).Cells(10).Value = n
 
             DataGridView1.Rows(i + 1).Cells(9).Value = StringDecoder.DecodeString(" ")
-            DataGridView1.Rows(i + 1).Cells(10).Value = CStr(d)
+            DataGridView1.Rows(i + 1).Cells(10).Value = d
 
             DataGridView1.Rows(i + 2).Cells(9).Value = StringDecoder.DecodeString(" ")
-            DataGridView1.Rows(i + 2).Cells(10).Value = CStr(u)
+            DataGridView1.Rows(i + 2).Cells(10).Value = u
 
             DataGridView1.Rows(i + 3).Cells(9).Value = StringDecoder.DecodeString("QōɈ")
             DataGridView1.Rows(i + 3).Cells(10).Value = Math.Round((n / d) * 100, 1) & StringDecoder.DecodeString("$")
