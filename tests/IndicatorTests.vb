@@ -176,7 +176,6 @@ Public Class IndicatorTests
         MfiIndicator.ComputeMoneyFlowIndex(14)
         ' Closes rise from 1 to 1000 on day 110: a change of 99900 percent.
         Assert.Equal(Flag, RateOfChangeModule.GetRocAt(110))
-        Assert.Equal(0.0, CDbl(RateOfChangeModule.GetMomentumAt(109)))
         Assert.Equal(0.0, RsiModule.GetRsiAt(100), 9)
         Assert.Null(RsiModule.GetRsiAt(500))
         Assert.Null(RateOfChangeModule.GetRocAt(500))

@@ -3,7 +3,7 @@
 ' sheet to standard output, one row a line, its cells separated by commas.
 Imports System.Runtime.InteropServices
 
-<ComVisible(True), ProgId("Excel.Application")>
+<ProgId("Excel.Application")>
 Public Class Application
     Public Property Visible As Boolean
     Public ReadOnly Property Workbooks As New Workbooks
