@@ -23,14 +23,14 @@ Module SignalEngine
         Dim d As Integer = 1
         Dim i As Integer = 1
         Dim iv1 As Integer = 0
-        Dim iv2 As Integer
+        Dim iv2 As Double
 
-        Dim wmaholder As Integer = 0
+        Dim wmaholder As Double = 0
 
         Dim emaholder
         Dim emaholder2
         Dim n As Integer = 0
-        Dim net As Integer = 0
+        Dim net As Double = 0
 
         Try
             wmalist.Clear()
@@ -101,7 +101,7 @@ Module SignalEngine
             End While
 
             'ema 3 of 2nd ema
-            While n < x - 1 + (z - 1) + (y - 1) 'starts EMA at data point (50+24+4)th item
+            While n < x + (z - 1) + (y - 1) 'starts EMA at data point (50+25+4)th item
                 frankema.Add(1.79E+308)
                 n += 1
             End While
@@ -182,8 +182,8 @@ Module SignalEngine
                         max1 = -0.05
                         max2 = 0.05
                     Else
-                        max2 = 0.95 * cutoff
-                        max1 = 1.05 * cutoff
+                        max2 = System.Math.Max(0.95 * cutoff, 1.05 * cutoff)
+                        max1 = System.Math.Min(0.95 * cutoff, 1.05 * cutoff)
 
 
                     End If
@@ -282,8 +282,8 @@ Module SignalEngine
                         max1 = -0.05
                         max2 = 0.05
                     Else
-                        max2 = 0.95 * cutoff
-                        max1 = 1.05 * cutoff
+                        max2 = System.Math.Max(0.95 * cutoff, 1.05 * cutoff)
+                        max1 = System.Math.Min(0.95 * cutoff, 1.05 * cutoff)
 
 
                     End If

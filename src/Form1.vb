@@ -159,7 +159,7 @@ Module AroonCalculator
     Public Function GetAroonOscillator(index As Integer)
         Try
             Dim adr As Object = (aroonup.Item(index) - aroondown.Item(index))
-            If adr > -200 And adr < 200 Then
+            If adr > -200 And adr < 200 And aroonup.Item(index) < 200 Then
                 Return adr
             Else
                 Return 1.79 * 10 ^ 308
@@ -206,7 +206,7 @@ Module MoneyFlowCalculator
                 If Not H - L = 0 Then
                     R = ((C - L - (H - C)) / (H - L)) * V
                 Else
-                    R = 0.5 * V
+                    R = 0
                 End If
 
                 ListOfCMF.Add(R)

@@ -17,7 +17,7 @@ Module MovingAverageCalculator
         Dim roll1 As Object
         Dim roll As Integer = 0
         Dim frankarray As New ArrayList
-        Dim e As Integer = 0
+        Dim e As Double = 0
         Dim wmafrank As Integer = 0
         Try
             wmalist.Clear()
@@ -70,7 +70,7 @@ Module MovingAverageCalculator
                 roll += 1
             Loop
 
-            Do While wmafrank < wmaPeriod - 1 + (emaLength - 1) + (frankPeriod - 1)
+            Do While wmafrank < wmaPeriod + (emaLength - 1) + (frankPeriod - 1)
                 frankema.Add(1.79E+308)
                 wmafrank += 1
             Loop

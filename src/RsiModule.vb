@@ -50,13 +50,13 @@ Module RsiModule
                     avg_gain.Add(avg_gain_value)
                     avg_minus.Add(avg_minus_value)
 
-                    ' With no averaged loss, rs is stored as 0, which the conversion below turns
-                    ' into an RSI of 0; the zero seeds do the same.
+                    ' With gains and no averaged loss, rs is stored as 1.79E+308, which the conversion
+                    ' below turns into an RSI of 100; with neither, and for the zero seeds, it is 0.
                     If (avg_minus_value <> 0) Then
                         Dim rs = avg_gain_value / -avg_minus_value
                         rsi_list.Add(rs)
                     Else
-                        rsi_list.Add(0)
+                        rsi_list.Add(If(avg_gain_value > 0, 1.79E+308, 0))
                     End If
                     i = i + 1
                 Loop
@@ -66,7 +66,7 @@ Module RsiModule
                     rsi_index = rsi_index + 1
                 End While
             ElseIf period = 15 Then
-                Dim avg_add = 0
+                Dim avg_add As Double = 0
                 Dim range_start = 0
                 Do While sum < 13
                     list.Add(0)
@@ -107,10 +107,10 @@ Module RsiModule
                     avg_minus.Add(avg_minus_value)
 
                     If (avg_minus_value <> 0) Then
-                        Dim rs = avg_gain_value / avg_minus_value
+                        Dim rs = avg_gain_value / -avg_minus_value
                         rsi_list.Add(rs)
                     Else
-                        rsi_list.Add(0)
+                        rsi_list.Add(If(avg_gain_value > 0, 1.79E+308, 0))
                     End If
                     i = i + 1
                 Loop

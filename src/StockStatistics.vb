@@ -15,7 +15,7 @@ Module StockStatistics
         Dim lc As Integer = 0
         Dim m As Integer = 0
         Dim n As Object
-        Dim maxoma, minoma As Integer
+        Dim maxoma As Integer, minoma As Double
         Dim oma
         Dim x As Integer = 0
         maxoma = 0

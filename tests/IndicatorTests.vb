@@ -82,6 +82,8 @@ Public Class IndicatorTests
         Assert.Equal(wma(61), MovingAverageCalculator.GetEmaValue(73), 9)
         Assert.Equal(wma(100) - 6, MovingAverageCalculator.GetEmaValue(100), 9)
         Assert.Equal(6 / wma(100) * 100, MovingAverageCalculator.GetDeviationPercent(100), 9)
+        ' The deviation's 5-day signal starts from the mean of its first five values, days 74 to 78.
+        Assert.Equal(Enumerable.Range(74, 5).Average(Function(i) 6 / wma(i) * 100), MovingAverageCalculator.GetSignalPositive(78), 9)
     End Sub
 
     <Fact>
@@ -111,6 +113,12 @@ Public Class IndicatorTests
         Assert.Equal(0.0, StockStatistics.GetRatio(32), 9)
         Assert.Equal(Flag, StockStatistics.GetAverage(43))
         Assert.Equal(50.0, StockStatistics.GetAverage(44), 9)
+        ' Three-day slow values: day 16 averages the fast 200 / 3, 100 and 0 of days 14 to 16.
+        StockStatistics.ComputeIndicators(13, 3)
+        Assert.Equal(500 / 9, StockStatistics.GetAverage(16), 9)
+        StockStatistics.ComputeIndicators(14, 3)
+        Assert.Equal(100 / 3, StockStatistics.GetShortRatio(13), 9)
+        Assert.Equal(500 / 9, StockStatistics.GetShortAverage(16), 9)
     End Sub
 
     <Fact>
@@ -121,9 +129,20 @@ Public Class IndicatorTests
         Dim gain3 As Double = (10 / 14 * 13 + 10) / 14
         Dim gain4 As Double = gain3 * 13 / 14, loss4 As Double = 30 / 14
         Dim gain5 As Double = (gain4 * 13 + 10) / 14, loss5 As Double = loss4 * 13 / 14
-        Assert.Equal(0.0, RsiModule.GetRsiAt(3), 9)
+        Assert.Equal(100.0, RsiModule.GetRsiAt(3), 9)
         Assert.Equal(100 - 100 / (1 + gain4 / loss4), RsiModule.GetRsiAt(4), 9)
         Assert.Equal(100 - 100 / (1 + gain5 / loss5), RsiModule.GetRsiAt(5), 9)
+    End Sub
+
+    <Fact>
+    Public Sub RsiOfFifteenDaysAgainstTheFourteenDayMean()
+        Load("RSI15", Function(i) Saw(i) + 0.4)
+        RsiModule.ComputeRsi(15)
+        ' Averages start on day 15, where 130 stands above the mean 1630 / 14; day 16 brings 100
+        ' against 1610 / 14, a loss of 15.
+        Dim gain16 As Double = (130 - 1630 / 14) / 14 * 13 / 14, loss16 As Double = 15 / 14
+        Assert.Equal(100.0, RsiModule.GetRsiAt(15), 9)
+        Assert.Equal(100 - 100 / (1 + gain16 / loss16), RsiModule.GetRsiAt(16), 9)
     End Sub
 
     <Fact>
