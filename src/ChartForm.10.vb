@@ -20,7 +20,7 @@ Partial Public Class ChartForm
                     .Visible = True
 
                     objBook = .Workbooks.Add
-                    sheet = objBook.Worksheets
+                    sheet = objBook.Worksheets(1)
 
                     For imeas = 0 To DataGridView1.Columns.Count - 1
                         sheet.Cells(1, imeas + 1).Value = DataGridView1.Columns(imeas).HeaderText
@@ -43,7 +43,7 @@ Partial Public Class ChartForm
             End If
         Catch ex As Exception
             MsgBox("")
-            DataGridView1.Enabled = False
+            DataGridView1.Enabled = True
             ContextMenuStrip1.Items(0).Enabled = False
 
         End Try

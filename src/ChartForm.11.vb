@@ -161,7 +161,7 @@ Partial Public Class ChartForm
                 XyChartNETCtl.Enabled = False
                 If (nodintra / 3) <= 100 Then
                     BuildChart(nplot, (HScrollBar1.Value) * 3, 1, 0)
-                    HScrollBar1.Value = 100 - (nodintra / 3)
+                    HScrollBar1.Value = (nodintra / 3)
                 End If
                 XyChartNETCtl.Enabled = True
                 XyChartNETCtl.Focus()

@@ -97,7 +97,7 @@ Partial Public Class ChartForm
                     End If
                 End If
 
-                If nodintra > results.Count Then nodintra = results.Count - 1
+                If nodintra >= results.Count Then nodintra = results.Count - 1
 
                 Dim hh As Integer = 0
                 Dim emam As New ArrayList
@@ -158,9 +158,9 @@ Partial Public Class ChartForm
 
                             Dim stf, ttf, rangeSec As Object
                             If stk2.Length = 6 Then
-                                ttf = (CDbl(stk2.Substring(0, 2)) - 9) * 3600 + CDbl(stk2.Substring(2, 2)) * 30
+                                ttf = (CDbl(stk2.Substring(0, 2)) - 9) * 3600 + CDbl(stk2.Substring(2, 2)) * 60
                             Else
-                                ttf = (CDbl(stk2.Substring(0, 1)) - 9) * 3600 + CDbl(stk2.Substring(1, 2)) * 30
+                                ttf = (CDbl(stk2.Substring(0, 1)) - 9) * 3600 + CDbl(stk2.Substring(1, 2)) * 60
                             End If
                             Dim te As Date
                             Dim se, hrs, mins As Object
@@ -176,15 +176,15 @@ Partial Public Class ChartForm
                                 stk = PriceHistory.GetDate(nodintra + nd)
                                 stk2 = PriceHistory.GetTime(nodintra + nd)
                                 If stk2.Length = 6 Then
-                                    se = (CDbl(stk2.Substring(0, 2)) * 3600 + CDbl(stk2.Substring(2, 2)) * 30)
+                                    se = (CDbl(stk2.Substring(0, 2)) * 3600 + CDbl(stk2.Substring(2, 2)) * 60)
                                     hrs = stk2.Substring(0, 2)
                                     mins = stk2.Substring(2, 2)
-                                    se = (hrs - 9) * 3600 + (mins - 15) * 30
+                                    se = (hrs - 9) * 3600 + (mins - 15) * 60
                                 Else
-                                    se = (CDbl(stk2.Substring(0, 1)) * 3600 + CDbl(stk2.Substring(1, 2)) * 30)
+                                    se = (CDbl(stk2.Substring(0, 1)) * 3600 + CDbl(stk2.Substring(1, 2)) * 60)
                                     hrs = stk2.Substring(0, 1)
                                     mins = stk2.Substring(1, 2)
-                                    se = (hrs - 9) * 3600 + (mins - 15) * 30
+                                    se = (hrs - 9) * 3600 + (mins - 15) * 60
                                 End If
                                 Dim ss As New Date(stk.Substring(0, 4), stk.Substring(5, 2), stk.Substring(8, 2), hrs, mins, CInt("00")) 'converto la data in timestamp
                                 te = ss

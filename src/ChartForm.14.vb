@@ -278,7 +278,7 @@ Partial Public Class ChartForm
             End If
             If labexchn.Length > 4 Then
                 labexchn = StrConv(labexchn, VbStrConv.ProperCase)
-                labexchn = labexchn.Remove(6, labexchn.Length - 6)
+                labexchn = labexchn.Remove(Math.Min(6, labexchn.Length))
             End If
             Label1.Text = ""
             Label2.Text = labexchn & " " & lablast & " " & labopen & " " & labhigh & " " & lablow & " " & labpre
@@ -370,8 +370,10 @@ Partial Public Class ChartForm
             Else
                 MsgBox("")
             End If
+            ToolStripProgressBar2.Visible = False
             request.Abort()
         Catch ex As Exception
+            ToolStripProgressBar2.Visible = False
             If request IsNot Nothing Then request.Abort()
         End Try
 

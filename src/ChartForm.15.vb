@@ -167,7 +167,7 @@ Partial Public Class ChartForm
     Private Sub OnProgressChanged(ByVal sender As Object, ByVal e As WebBrowserProgressChangedEventArgs)
 
         ToolStripProgressBar2.Maximum = e.MaximumProgress
-        ToolStripProgressBar2.Value = e.CurrentProgress
+        ToolStripProgressBar2.Value = Math.Max(e.CurrentProgress, 0)
         If ToolStripProgressBar2.Value = 0 Then
             ToolStripProgressBar2.Visible = False
         Else : Me.ToolStripProgressBar2.Visible = True

@@ -180,7 +180,7 @@ Partial Public Class ChartForm
             While yjk < pr
                 Dim tyu As String = DataGridView1.Rows(yjk).Cells(10).Value
                 Try
-                    If dayCount = 1 Then
+                    If CStr(DataGridView1.Rows(yjk).Cells(4).Value) = "1" Then
                         DataGridView1.Rows(yjk).DefaultCellStyle.BackColor = Color.FromArgb(230, 255, 230)
                     ElseIf CDbl(tyu.Replace("$", "")) < 0 Then
                         DataGridView1.Rows(yjk).DefaultCellStyle.BackColor = Color.FromArgb(255, 215, 215)

@@ -73,7 +73,7 @@ Partial Public Class ChartForm
 
                 Dim i = 0
                 Dim RandomClass As New Random
-                Dim LineColors() As Object = {"red", "purple", "brown", "black", "skyblue", "lightgreen", "violetered", "orangered", "yellow", "plum", "green", "sienna", "gold", "beige", "magenta", "olive", "ForestGreen", "SlateBlue", "steelblue", "ivory", "bisque", "khaki", "coral", "lavender", "crimson", "maroon", "goldablet"}
+                Dim LineColors() As Object = {"red", "purple", "brown", "black", "skyblue", "lightgreen", "mediumvioletred", "orangered", "yellow", "plum", "green", "sienna", "gold", "beige", "magenta", "olive", "ForestGreen", "SlateBlue", "steelblue", "ivory", "bisque", "khaki", "coral", "lavender", "crimson", "maroon", "goldenrod"}
 
                 For i = 0 To ListBox1Test.Count - 1 Step 1
                     If i < 27 Then
@@ -178,6 +178,7 @@ Partial Public Class ChartForm
 
         Catch ex As Exception
             MsgBox("Error, failed to export data!", MsgBoxStyle.Exclamation)
+            XyChartNETCtl.Enabled = True
             ToolStripProgressBar2.Value = 100
             ToolStripProgressBar2.Visible = 0
             ContextMenuStrip2.Items(6).Enabled = False

@@ -75,6 +75,7 @@ Partial Public Class ChartForm
             End If
 
         Catch ex As Exception
+            FileClose(1)
         End Try
 
     End Sub

@@ -177,7 +177,7 @@ Partial Public Class ChartForm
 
             If labexchn.Length > 4 Then
                 labexchn = StrConv(labexchn, vbProperCase)
-                labexchn = labexchn.Remove(6, labexchn.Length - 6)
+                labexchn = labexchn.Remove(Math.Min(6, labexchn.Length))
             End If
 
             franklin = Math.Round(franklin, 2)

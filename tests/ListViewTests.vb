@@ -6,7 +6,9 @@ Public Class ListViewTests
         WriteDaily("BUYA", Days(120, Function(i) 40 + i * 0.5))
         File.WriteAllText("gridfile.xml", "<grid>" &
             "<kjgrid><gridsymbol>BUYA</gridsymbol><gridsdate>Buy A</gridsdate><gridedate>12/1/2026</gridedate><gridstatus>80</gridstatus></kjgrid>" &
-            "<kjgrid><gridsymbol>GONE</gridsymbol><gridsdate>Gone</gridsdate><gridedate>12/1/2026</gridedate><gridstatus>10</gridstatus></kjgrid></grid>")
+            "<kjgrid><gridsymbol>GONE</gridsymbol><gridsdate>Gone</gridsdate><gridedate>12/1/2026</gridedate><gridstatus>10</gridstatus></kjgrid>" &
+            "<kjgrid><gridsymbol>BUYA</gridsymbol><gridsdate>Down</gridsdate><gridedate>12/1/2026</gridedate><gridstatus>200</gridstatus></kjgrid>" &
+            "<kjgrid><gridsymbol>BUYA</gridsymbol><gridsdate>Today</gridsdate><gridedate>12/11/2026</gridedate><gridstatus>200</gridstatus></kjgrid></grid>")
         Using form = NewForm()
             Assert.Equal(0, Run(Sub() form.TableToolStripMenuItem3.PerformClick()))
             Dim row = form.DataGridView1.Rows(0).Cells
@@ -18,6 +20,9 @@ Public Class ListViewTests
             Assert.Equal("24.4$", row(10).Value)
             Assert.Equal("GONE", form.DataGridView1.Rows(1).Cells(0).Value)
             Assert.Equal("", form.DataGridView1.Rows(1).Cells(6).Value)
+            ' Each row takes its own colour: a loss is red, a first day green.
+            Assert.Equal(Color.FromArgb(255, 215, 215), form.DataGridView1.Rows(2).DefaultCellStyle.BackColor)
+            Assert.Equal(Color.FromArgb(230, 255, 230), form.DataGridView1.Rows(3).DefaultCellStyle.BackColor)
         End Using
     End Sub
 
@@ -27,11 +32,12 @@ Public Class ListViewTests
         WriteDaily("INSA", Days(120, Function(i) 40 + i * 0.5))
         File.WriteAllText("LicAndSettings.xml", "<settings>" &
             "<INSTR><NAME>First</NAME><PAR>INSA</PAR><CMENT>12/2/2026</CMENT><PNAM>a</PNAM><COL>50</COL><UNI>1</UNI></INSTR>" &
-            "<INSTR><NAME>Second</NAME><PAR>NONE</PAR><CMENT>12/2/2026</CMENT><PNAM>b</PNAM><COL>50</COL><UNI>1</UNI></INSTR></settings>")
+            String.Concat(Enumerable.Repeat("<INSTR><NAME>Second</NAME><PAR>NONE</PAR><CMENT>12/2/2026</CMENT><PNAM>b</PNAM><COL>50</COL><UNI>1</UNI></INSTR>", 6)) & "</settings>")
         Using form = NewForm()
             Assert.Equal(0, Run(Sub() form.GraphToolStripMenuItem3.PerformClick()))
             Dim chart = form.XyChartNETCtl
-            Assert.Equal(2, chart.NumProfiles)
+            Assert.Equal(7, chart.NumProfiles)
+            Assert.Equal(255, chart.Profile(6).LineColor.A)
             Assert.Equal("First", chart.Profile(0).Label)
             Assert.Equal(10, chart.ChartData(1, 0))
             Assert.Equal(99, chart.ChartData(1, 1), 6)

@@ -16,7 +16,19 @@ Public Class Workbooks
 End Class
 
 Public Class Workbook
-    Public ReadOnly Property Worksheets As New Worksheet
+    Public ReadOnly Property Worksheets As New Sheets
+End Class
+
+' A new workbook's sheets, counted from 1; it has one.
+Public Class Sheets
+    Private ReadOnly _sheet As New Worksheet
+
+    Default Public ReadOnly Property Item(ByVal index As Integer) As Worksheet
+        Get
+            If index <> 1 Then Throw New ArgumentOutOfRangeException(NameOf(index))
+            Return _sheet
+        End Get
+    End Property
 End Class
 
 Public Class Worksheet
