@@ -182,8 +182,8 @@ Module SignalEngine
                         max1 = -0.05
                         max2 = 0.05
                     Else
-                        max2 = System.Math.Max(0.95 * cutoff, 1.05 * cutoff)
-                        max1 = System.Math.Min(0.95 * cutoff, 1.05 * cutoff)
+                        max2 = 0.95 * cutoff
+                        max1 = 1.05 * cutoff
 
 
                     End If
@@ -282,8 +282,8 @@ Module SignalEngine
                         max1 = -0.05
                         max2 = 0.05
                     Else
-                        max2 = System.Math.Max(0.95 * cutoff, 1.05 * cutoff)
-                        max1 = System.Math.Min(0.95 * cutoff, 1.05 * cutoff)
+                        max2 = 0.95 * cutoff
+                        max1 = 1.05 * cutoff
 
 
                     End If

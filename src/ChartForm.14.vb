@@ -278,7 +278,7 @@ Partial Public Class ChartForm
             End If
             If labexchn.Length > 4 Then
                 labexchn = StrConv(labexchn, VbStrConv.ProperCase)
-                labexchn = labexchn.Remove(Math.Min(6, labexchn.Length))
+                labexchn = Strings.Left(labexchn, 6)
             End If
             Label1.Text = ""
             Label2.Text = labexchn & " " & lablast & " " & labopen & " " & labhigh & " " & lablow & " " & labpre

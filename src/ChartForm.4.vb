@@ -57,9 +57,9 @@ Partial Public Class ChartForm
                 tim.Reverse()
 
                 lablast = tim(tim.Count - 1)   'today intraday last index
-                eodprice = price(price.Count - 1) 'eod last index
+                eodprice = If(price.Count > 0, price(price.Count - 1), 0) 'eod last index
                 labopen = tim(0)
-                labpre = tim(tim.Count - 2)
+                labpre = tim(Math.Max(tim.Count - 2, 0))
                 tim.Sort()
                 lablow = tim(0)
                 labhigh = tim(tim.Count - 1)
@@ -177,7 +177,7 @@ Partial Public Class ChartForm
 
             If labexchn.Length > 4 Then
                 labexchn = StrConv(labexchn, vbProperCase)
-                labexchn = labexchn.Remove(Math.Min(6, labexchn.Length))
+                labexchn = Strings.Left(labexchn, 6)
             End If
 
             franklin = Math.Round(franklin, 2)

@@ -294,7 +294,7 @@ Partial Public Class ChartForm
             Me.tname.Clear()
             Me.ListBox7.Items.Clear()
 
-            Me._xmlDoc.Load("d:\watch.xml")
+            Me._xmlDoc.Load("\default..xml")
             ' Get a named collection of elements.
             Dim bookitem6 As XmlNodeList = _xmlDoc.GetElementsByTagName("")
 

@@ -149,7 +149,7 @@ Partial Public Class ChartForm
             End If
 
             For Each retxt In portsymbol
-                rec = System.Text.RegularExpressions.Regex.Match(retxt, stexttoshow, RegexOptions.IgnoreCase)
+                rec = System.Text.RegularExpressions.Regex.Match(retxt, "^" & Regex.Escape(stexttoshow) & "$", RegexOptions.IgnoreCase)
                 If rec.Success Then
                     Try
 
@@ -172,7 +172,7 @@ Partial Public Class ChartForm
             Next
 
             For Each rtext In watchsymbol
-                rec = System.Text.RegularExpressions.Regex.Match(rtext, stexttoshow, RegexOptions.IgnoreCase)
+                rec = System.Text.RegularExpressions.Regex.Match(rtext, "^" & Regex.Escape(stexttoshow) & "$", RegexOptions.IgnoreCase)
                 If rec.Success Then
                     Try
 
@@ -382,6 +382,7 @@ Partial Public Class ChartForm
             For Each retxt In stocksymbol
 
                 If BackgroundWorker1.CancellationPending Then Exit For
+                Try
 
                 rec1 = New System.Text.RegularExpressions.Regex(d(48))
                 m1 = rec1.Match(retxt, 0)
@@ -406,11 +407,11 @@ Partial Public Class ChartForm
                             buyname.Add(stockname(i))
                             buydate.Add(PriceDataLoader.GetLastDate())
                             buyprice.Add(PriceDataLoader.GetLastClosePrice())
-                            ListBox2.Items.Add(retxt)
+                            ListBox2.Invoke(Sub() ListBox2.Items.Add(retxt))
                         ElseIf reccode = 2 Then
                             selllist.Add(retxt)
                             sellname.Add(stockname(i))
-                            ListBox3.Items.Add(retxt)
+                            ListBox3.Invoke(Sub() ListBox3.Items.Add(retxt))
 
                         End If
                     ElseIf thevars = 403 Or thevars = 999 Then
@@ -419,6 +420,8 @@ Partial Public Class ChartForm
                     End If
 
                 End If
+                Catch ex As Exception
+                End Try
 
                 i = i + 1
 
@@ -461,7 +464,6 @@ Partial Public Class ChartForm
                         pstop = 0
                         BackgroundWorker1.WorkerReportsProgress = True
                         BackgroundWorker1.WorkerSupportsCancellation = True
-                        BackgroundWorker1.RunWorkerAsync()
 
                         Start.Enabled = False
                         Stopbutton.Enabled = True
@@ -477,6 +479,7 @@ Partial Public Class ChartForm
                         buydate.Clear()
                         buyprice.Clear()
                         buystat = 0
+                        BackgroundWorker1.RunWorkerAsync()
 
                         With ToolStripStatusLabel1
                             If ToolStripProgressBar1.Visible Then
@@ -499,7 +502,6 @@ Partial Public Class ChartForm
                 pstop = 0
                 BackgroundWorker1.WorkerReportsProgress = True
                 BackgroundWorker1.WorkerSupportsCancellation = True
-                BackgroundWorker1.RunWorkerAsync()
 
                 Start.Enabled = False
                 Stopbutton.Enabled = True
@@ -514,6 +516,7 @@ Partial Public Class ChartForm
                 sellname.Clear()
                 buydate.Clear()
                 buyprice.Clear()
+                BackgroundWorker1.RunWorkerAsync()
 
                 With ToolStripStatusLabel1
                     If ToolStripProgressBar1.Visible Then

@@ -114,7 +114,7 @@ Partial Public Class ChartForm
                     Try
                         Dim qty = PriceHistory.GetClose(lastIndex)
                         DataArray(1, increment) = (dateFrom.ToOADate - fromX.ToOADate) + 1
-                        DataArray(1, increment + 1) = ((((qty - dayRange) / dayRange) ^ 3) * 100)
+                        DataArray(1, increment + 1) = (((qty - dayRange) / dayRange) * 100)
                     Catch ex As Exception
                         DataArray(1, increment) = 1
                         DataArray(1, increment + 1) = 0
@@ -155,6 +155,7 @@ Partial Public Class ChartForm
             Timer5.Enabled = False
         Catch ex As Exception
             Timer2.Enabled = False
+            XyChartNETCtl.Enabled = True
             MsgBox(StringDecoder.DecodeString("ŴƆɜƱóŴţûĤŪưò"))
             ToolStripProgressBar2.Value = 100
             ToolStripProgressBar2.Visible = False

@@ -6,8 +6,8 @@ Partial Public Class ChartForm
 
     Private Sub LoadReport(ByVal sender As System.Object, ByVal e As System.EventArgs)
         Dim n As Integer = 0
-        Dim d As Integer = 0
-        Dim u As Integer = 0
+        Dim d As Double = 0
+        Dim u As Double = 0
         Dim v As Integer = 0
         Dim parlist As New List(Of OpenPosition)
         Try
@@ -219,6 +219,7 @@ Partial Public Class ChartForm
 
             tabletop = 1
             ApplyPanelLayout(3)
+            DataGridView1.Enabled = True
             MsgBox(StringDecoder.DecodeString(""))
             ToolStripProgressBar2.Value = 100
             ToolStripProgressBar2.Visible = False

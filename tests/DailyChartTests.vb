@@ -22,6 +22,11 @@ Public Class DailyChartTests
             Assert.Contains("72.9", form.Label2.Text)
             Assert.True(form.ContextMenuStrip1.Items(0).Enabled)
         End Using
+        ' A five-letter exchange name leaves the quote labels filled too.
+        File.AppendAllText(Path.Combine(Environment.GetEnvironmentVariable("QUOTESERVER_DATA"), "exchanges.csv"), "FIVE,XETRA" & vbLf)
+        Using form = ChartOf("FIVE", 200)
+            Assert.Contains("72.9", form.Label2.Text)
+        End Using
     End Sub
 
     <Fact>
