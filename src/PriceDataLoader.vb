@@ -59,6 +59,7 @@ Module PriceDataLoader
                 q = sr.ReadLine
                 Do While Not q Is Nothing
                     s = q.Split(",")
+                    If s.Length >= 7 Then
                     dateString = s(0).Replace(StringDecoder.DecodeString("#"), "")
                     dateList.Add(dateString)
 
@@ -68,6 +69,7 @@ Module PriceDataLoader
                     closeList.Add(s(4))
                     volList.Add(s(5))
                     endList.Add(s(6))
+                    End If
                     q = sr.ReadLine
                 Loop
 
@@ -84,6 +86,7 @@ Module PriceDataLoader
                     statuscode = 500
                 End If
             End If
+            response.Close()
             wr.Abort()
 
             Return statuscode
@@ -121,6 +124,7 @@ Module PriceDataLoader
                     endList.Add(s(6))
                 End If
 
+                response.Close()
                 wr.Abort()
                 TrimIncompleteRows()
             End If

@@ -83,6 +83,7 @@ Module PriceHistory
                 Do Until substr Is Nothing
                     Dim sp() As String
                     sp = substr.Split(",")
+                    If sp.Length >= 7 Then
                     Dim es As String = sp(0).Replace("#", "")
                     dateList.Add(es)
 
@@ -93,6 +94,7 @@ Module PriceHistory
                     closeList.Add(sp(4))
                     volList.Add(sp(5))
                     endList.Add(sp(6))
+                    End If
                     substr = ms.ReadLine
                 Loop
                 dateList.Reverse()
@@ -107,6 +109,7 @@ Module PriceHistory
                 request.Abort()
                 Return responsecode
             End If
+            response.Close()
             request.Abort()
 
             Dim reg1 As New Regex(("-Ōɒ"))
@@ -188,6 +191,7 @@ Module PriceHistory
             chng.Add(sp2(8))
             perchg.Add(sp2(9).Replace("#", ""))
             exchg.Add(sp2(10).Replace("#", ""))
+            response2.Close()
             request2.Abort()
         Catch ex As Exception
         End Try
@@ -356,6 +360,7 @@ Module PriceHistory
                 volList.AddRange(volliste)
             End If
 
+            response.Close()
             request.Abort()
             Return responsecode
         Catch ex As Exception
@@ -646,8 +651,9 @@ Module PriceHistory
                         substr = ms.ReadLine
 
                     Loop
+                    response.Close()
                     Return 1
-                Else : Return 0
+                Else : response.Close() : Return 0
                 End If
 
             End If

@@ -60,7 +60,7 @@ Module QuoteSeries
 
                 While Not arr Is Nothing
                     Dim arr1() As String = arr.Split(",")
-
+                    If arr1.Length >= 6 Then
                     dateList.Add(arr1(0))
                     closeList.Add(arr1(1))
                     endList.Add(arr1(1))
@@ -68,13 +68,15 @@ Module QuoteSeries
                     lowList.Add(arr1(3))
                     openList.Add(arr1(4))
                     volList.Add(arr1(5))
+                    End If
                     arr = readStream.ReadLine
                 End While
             End If
+            responceHTTP.Close()
             requestHTTP.Abort()
             Return responceCode
         Catch ex As Exception
-
+            If responceHTTP IsNot Nothing Then responceHTTP.Close()
         End Try
     End Function
     Public Function FetchLatestQuote(ByVal addr As String)
@@ -124,9 +126,11 @@ Module QuoteSeries
             prevopen.Add(listOfLastInfo(7))
             chng.Add(listOfLastInfo(8))
             perchg.Add(listOfLastInfo(9).Replace("#", ""))
+            responceHTTP.Close()
             requestHTTP.Abort()
 
         Catch ex As Exception
+            If responceHTTP IsNot Nothing Then responceHTTP.Close()
 
         End Try
     End Function
@@ -161,8 +165,8 @@ Module QuoteSeries
     Public Function GetMaxVolume()
         Try
             Dim maxOfVol As Object
-            volList.Sort()
-            maxOfVol = volList(GetCount() - 1)
+            Dim sorted = volList.Cast(Of Object)().OrderBy(Function(v) CDbl(v)).ToList()
+            maxOfVol = sorted(GetCount() - 1)
             Return maxOfVol
         Catch ex As Exception
 
@@ -171,8 +175,8 @@ Module QuoteSeries
     Public Function GetMinVolume()
         Try
             Dim minOfVol As Object
-            volList.Sort()
-            minOfVol = volList(0)
+            Dim sorted = volList.Cast(Of Object)().OrderBy(Function(v) CDbl(v)).ToList()
+            minOfVol = sorted(0)
             Return minOfVol
         Catch ex As Exception
 
@@ -200,8 +204,8 @@ Module QuoteSeries
     Public Function GetMinEnd()
         Try
             Dim minOfEn As Object
-            endList.Sort()
-            minOfEn = endList(0)
+            Dim sorted = endList.Cast(Of Object)().OrderBy(Function(v) CDbl(v)).ToList()
+            minOfEn = sorted(0)
             Return minOfEn
         Catch ex As Exception
 
@@ -210,8 +214,8 @@ Module QuoteSeries
     Public Function GetMaxEnd()
         Try
             Dim maxOfEn As Object
-            endList.Sort()
-            maxOfEn = endList(GetCount() - 1)
+            Dim sorted = endList.Cast(Of Object)().OrderBy(Function(v) CDbl(v)).ToList()
+            maxOfEn = sorted(GetCount() - 1)
             Return maxOfEn
         Catch ex As Exception
 

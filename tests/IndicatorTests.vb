@@ -32,13 +32,19 @@ Public Class IndicatorTests
     End Sub
 
     <Fact>
-    Public Sub PriceHistoryDropsALastRowWithoutVolumeAndWantsAHundredRows()
+    Public Sub PriceHistoryDropsALastRowWithoutVolumeOrAShortRowAndWantsAHundredRows()
         Dim rows = Days(120, AddressOf Line)
         rows(119)(5) = 0
         WriteDaily("NOVOL", rows)
         Assert.Equal(200, PriceHistory.LoadRecentBars("NOVOL", 10))
         Assert.Equal(119, PriceHistory.GetCount())
         Assert.Equal("69", PriceHistory.GetClose(118))
+        ' A row cut short is left out, and the lists stay in step.
+        WriteDaily("SHORT", Days(120, AddressOf Line))
+        File.AppendAllText(Path.Combine(Environment.GetEnvironmentVariable("QUOTESERVER_DATA"), "daily", "SHORT.csv"), "2026-11-01,5" & vbLf)
+        Assert.Equal(200, PriceHistory.LoadRecentBars("SHORT", 10))
+        Assert.Equal(120, PriceHistory.GetCount())
+        Assert.Equal("69.5", PriceHistory.GetClose(119))
         WriteDaily("FEW", Days(99, AddressOf Line))
         Assert.Equal(500, PriceHistory.LoadRecentBars("FEW", 10))
     End Sub

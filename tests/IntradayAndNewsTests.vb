@@ -5,7 +5,7 @@ Public Class IntradayAndNewsTests
         WriteDaily("INTRA", Days(120, Function(i) 40 + i * 0.5))
         Dim start As Long = 1796999400
         WriteFile(Environment.GetEnvironmentVariable("QUOTESERVER_DATA"), "intraday", "INTRA.csv",
-                  "Time,Close,High,Low,Open,Volume" & vbLf & String.Join(vbLf, Enumerable.Range(0, 20).Select(Function(i) $"{start + 600 * i},{10 + i * 0.25},{11 + i * 0.25},{9 + i * 0.25},{10 + i * 0.25},{100 + i}")))
+                  "Time,Close,High,Low,Open,Volume" & vbLf & String.Join(vbLf, Enumerable.Range(0, 20).Select(Function(i) $"{start + 600 * i},{9 + i * 0.25},{10 + i * 0.25},{8 + i * 0.25},{9 + i * 0.25},{100 + i}")))
         Using form = NewForm()
             Assert.Equal(0, Run(Sub() form.LoadSymbolChart("INTRA", "Intra")))
             Assert.Equal(0, Run(Sub() form.LoadChart()))
@@ -13,10 +13,11 @@ Public Class IntradayAndNewsTests
             Assert.Equal(2, chart.NumProfiles)
             Assert.Equal(20, chart.Profile(0).NumSamples)
             Assert.Equal(form.FromUnixSeconds(start).ToLocalTime().ToOADate(), chart.ChartData(0, 0))
-            Assert.Equal(10, chart.ChartData(0, 1))
-            Assert.Equal(14.75, chart.ChartData(19, 1))
+            Assert.Equal(9, chart.ChartData(0, 1))
+            Assert.Equal(13.75, chart.ChartData(19, 1))
             Assert.Equal(119, chart.ChartData(19, 3))
-            Assert.Equal("Unknow 14.75 10 14.75 10 14.5", form.Label2.Text)
+            ' Closes run from 9 to 13.75: the high and low are taken by value.
+            Assert.Equal("Unknow 13.75 9 13.75 9 13.5", form.Label2.Text)
         End Using
     End Sub
 
