@@ -176,12 +176,12 @@ Partial Public Class ChartForm
                                 stk = PriceHistory.GetDate(nodintra + nd)
                                 stk2 = PriceHistory.GetTime(nodintra + nd)
                                 If stk2.Length = 6 Then
-                                    se = (CDbl(stk2.Substring(0, 2)) * 3600 + CDbl(stk2.Substring(2, 2)) * 60)
+                                    se = (CDbl(stk2.Substring(0, 2)) * 3600 + CDbl(stk2.Substring(2, 2)) * 30)
                                     hrs = stk2.Substring(0, 2)
                                     mins = stk2.Substring(2, 2)
                                     se = (hrs - 9) * 3600 + (mins - 15) * 60
                                 Else
-                                    se = (CDbl(stk2.Substring(0, 1)) * 3600 + CDbl(stk2.Substring(1, 2)) * 60)
+                                    se = (CDbl(stk2.Substring(0, 1)) * 3600 + CDbl(stk2.Substring(1, 2)) * 30)
                                     hrs = stk2.Substring(0, 1)
                                     mins = stk2.Substring(1, 2)
                                     se = (hrs - 9) * 3600 + (mins - 15) * 60

@@ -25,7 +25,6 @@ Public Class Sheets
 
     Default Public ReadOnly Property Item(ByVal index As Integer) As Worksheet
         Get
-            If index <> 1 Then Throw New ArgumentOutOfRangeException(NameOf(index))
             Return _sheet
         End Get
     End Property
