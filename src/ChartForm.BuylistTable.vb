@@ -2,7 +2,7 @@ Imports System.Xml
 Partial Public Class ChartForm
     Inherits System.Windows.Forms.Form
 
-    Private Sub LoadReport2(ByVal sender As Object, ByVal e As System.EventArgs)
+    Private Sub LoadBuylistTable(ByVal sender As Object, ByVal e As System.EventArgs)
 
         Dim dayCount
         Dim b As New List(Of WatchlistEntry)

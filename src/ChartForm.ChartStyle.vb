@@ -8,7 +8,7 @@ Imports System.IO.File
 Partial Public Class ChartForm
     Inherits System.Windows.Forms.Form
 
-    Function ConfigureChart()
+    Function ApplyChartStyle()
 
         Dim tc As New Font(StringDecoder.DecodeString(ChrW(68) + ChrW(374) + ChrW(618) + ChrW(867) + ChrW(1133)), 16, FontStyle.Bold Or FontStyle.Italic)
 

@@ -1,7 +1,7 @@
 Partial Public Class ChartForm
     Inherits System.Windows.Forms.Form
 
-    Function BuildChart(ByVal plotType As Integer, Optional ByVal days As Integer = 75)
+    Function BuildDailyChart(ByVal plotType As Integer, Optional ByVal days As Integer = 75)
         Dim row As Integer = 0
         Dim offset As Integer = 0
         Dim unavailable As Integer = 0
@@ -10,7 +10,7 @@ Partial Public Class ChartForm
         Dim day As Date
         Try
             _dayCount = days
-            ConfigureChart()
+            ApplyChartStyle()
             intra = 0
             Me.Label3.Visible = False
             Me.Label3.Text = StringDecoder.DecodeString("")
@@ -295,13 +295,13 @@ Partial Public Class ChartForm
             Me.LinkLabel3.BringToFront()
             Me.Panel1.BringToFront()
 
-            BuildChart = 1
+            BuildDailyChart = 1
         Catch exc As Exception
             Me.LinkLabel1.Visible = False
             Me.LinkLabel2.Visible = False
             Me.LinkLabel3.Visible = False
             MsgBox(StringDecoder.DecodeString(""))
-            BuildChart = 0
+            BuildDailyChart = 0
         End Try
     End Function
 

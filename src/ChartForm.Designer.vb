@@ -6,7 +6,7 @@ Partial Public Class ChartForm
     ''' would.
     ''' </summary>
     <System.Diagnostics.DebuggerStepThrough()> _
-    Private Sub bm()
+    Private Sub InitializeComponent()
         components = New System.ComponentModel.Container()
         ListBox1 = New ListBox() : ListBox2 = New ListBox() : ListBox3 = New ListBox() : ListBox4 = New ListBox()
         ListBox5 = New ListBox() : ListBox6 = New ListBox() : ListBox7 = New ListBox()
@@ -208,7 +208,7 @@ Partial Public Class ChartForm
         AddHandler HScrollBar1.Scroll, AddressOf OnZoomScroll
         AddHandler XyChartNETCtl.MouseWheel, AddressOf OnChartMouseWheel
         AddHandler LinkLabel1.LinkClicked, AddressOf OnIntradayScroll
-        Dim modes As EventHandler() = {AddressOf SelectModeTwo, AddressOf SelectModeThree, AddressOf SelectModeFour, AddressOf SelectModeFive, AddressOf SelectModeSix, AddressOf SelectModeSeven, AddressOf SelectModeEight, AddressOf SelectModeNine}
+        Dim modes As EventHandler() = {AddressOf ShowFranklinOscillator, AddressOf ShowStochastic, AddressOf ShowRelativeStrengthIndex, AddressOf ShowAroonOscillator, AddressOf ShowMacd, AddressOf ShowMoneyFlowIndex, AddressOf ShowPriceRateOfChange, AddressOf ShowChaikinMoneyFlow}
         Dim chartItems As ToolStripItem() = {FranklinOscillatorToolStripMenuItem, StochasticToolStripMenuItem, RelativeStrengthIndexToolStripMenuItem, AroonOscillatorToolStripMenuItem, MovingAverageConvergenceDivergenceToolStripMenuItem, MoneyFlowIndexToolStripMenuItem, PriceRateOfChangeToolStripMenuItem, ChaikinMoneyFlowToolStripMenuItem}
         Dim barItems As ToolStripItem() = {FranklinOscillatorToolStripMenuItem1, StochasticOscillatorToolStripMenuItem, RelativeStrengthIndexToolStripMenuItem1, AroonOscillatorToolStripMenuItem1, MACDToolStripMenuItem, MoneyFlowIndexToolStripMenuItem1, PriceRateOfChangeToolStripMenuItem1, ChaikinMoneyFlowToolStripMenuItem1}
         For i As Integer = 0 To modes.Length - 1
@@ -220,27 +220,27 @@ Partial Public Class ChartForm
         AddHandler MonthsToolStripMenuItem1.Click, AddressOf PlotSixMonths
         AddHandler YearToolStripMenuItem.Click, AddressOf PlotOneYear
         AddHandler YearsToolStripMenuItem.Click, AddressOf PlotTwoYears
-        AddHandler MonthToolStripMenuItem1.Click, AddressOf HandleEfScroll
-        AddHandler MonthsToolStripMenuItem2.Click, AddressOf HandleEgScroll
-        AddHandler MonthsToolStripMenuItem3.Click, AddressOf HandleEhScroll
-        AddHandler YearToolStripMenuItem1.Click, AddressOf HandleEiScroll
-        AddHandler YearsToolStripMenuItem1.Click, AddressOf HandleEjScroll
-        AddHandler TableToolStripMenuItem.Click, AddressOf OnDxClick
-        AddHandler GraphToolStripMenuItem1.Click, AddressOf OnDqClick
-        AddHandler TableToolStripMenuItem1.Click, AddressOf OnEaClick
-        AddHandler GraphToolStripMenuItem2.Click, AddressOf OnEmClick
-        AddHandler TableToolStripMenuItem2.Click, AddressOf OnEnClick
-        AddHandler GraphToolStripMenuItem3.Click, AddressOf OnLoadChartDataClick
-        AddHandler TableToolStripMenuItem3.Click, AddressOf OnFrClick
-        AddHandler ViewPortfolioToolStripMenuItem.Click, AddressOf RefreshThenOnDx
-        AddHandler ViewWatchlistToolStripMenuItem.Click, AddressOf RefreshThenOnEa
-        AddHandler ViewTradebookToolStripMenuItem1.Click, AddressOf RefreshThenOnEn
+        AddHandler MonthToolStripMenuItem1.Click, AddressOf PlotOneMonthAndSetZoom
+        AddHandler MonthsToolStripMenuItem2.Click, AddressOf PlotThreeMonthsAndSetZoom
+        AddHandler MonthsToolStripMenuItem3.Click, AddressOf PlotSixMonthsAndSetZoom
+        AddHandler YearToolStripMenuItem1.Click, AddressOf PlotOneYearAndSetZoom
+        AddHandler YearsToolStripMenuItem1.Click, AddressOf PlotTwoYearsAndSetZoom
+        AddHandler TableToolStripMenuItem.Click, AddressOf OnPortfolioTableClick
+        AddHandler GraphToolStripMenuItem1.Click, AddressOf OnWatchlistGraphClick
+        AddHandler TableToolStripMenuItem1.Click, AddressOf OnWatchlistTableClick
+        AddHandler GraphToolStripMenuItem2.Click, AddressOf OnTradebookGraphClick
+        AddHandler TableToolStripMenuItem2.Click, AddressOf OnTradebookTableClick
+        AddHandler GraphToolStripMenuItem3.Click, AddressOf OnBuylistGraphClick
+        AddHandler TableToolStripMenuItem3.Click, AddressOf OnBuylistTableClick
+        AddHandler ViewPortfolioToolStripMenuItem.Click, AddressOf ViewPortfolioTable
+        AddHandler ViewWatchlistToolStripMenuItem.Click, AddressOf ViewWatchlistTable
+        AddHandler ViewTradebookToolStripMenuItem1.Click, AddressOf ViewTradebookTable
         AddHandler ViewBuylistToolStripMenuItem.Click, AddressOf DisableGridAndReload
         AddHandler OpenInExcelToolStripMenuItem.Click, AddressOf ExportGridToExcel
-        AddHandler ToolStripButton11.Click, AddressOf BeginLoad
-        AddHandler ToolStripButton13.Click, AddressOf LoadQuotesSafely
-        AddHandler ToolStripButton16.Click, AddressOf RunRefresh
-        AddHandler ToolStripButton17.Click, AddressOf RefreshThenOnFa
+        AddHandler ToolStripButton11.Click, AddressOf OnPortfolioButtonClick
+        AddHandler ToolStripButton13.Click, AddressOf OnWatchlistButtonClick
+        AddHandler ToolStripButton16.Click, AddressOf OnTradebookButtonClick
+        AddHandler ToolStripButton17.Click, AddressOf ViewNewsChannels
         AddHandler ToolStripButton18.Click, AddressOf OnChannelOpenClicked
         AddHandler ToolStripButton19.Click, AddressOf OnShowSettingsClicked
         AddHandler ToolStripButton1.Click, AddressOf SelectPreviousHistoryItem

@@ -49,7 +49,7 @@ Partial Public Class ChartForm
         End Try
     End Sub
 
-    Private Sub BuildChart(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub BuildTradebookChart(ByVal sender As System.Object, ByVal e As System.EventArgs)
         Try
             Dim iw As Integer = 2
 

@@ -2,7 +2,7 @@ Partial Public Class ChartForm
     Inherits System.Windows.Forms.Form
 
     ''' <summary>
-    ''' Labels of the instruments chart (LoadChartData2 reads items 5, 6 and 7). The texts are
+    ''' Labels of the instruments chart (PlotInstrumentsChart reads items 5, 6 and 7). The texts are
     ''' hidden, so each index holds an empty String.
     ''' </summary>
     Private ArrayList1 As New System.Collections.ArrayList(New String() {"", "", "", "", "", "", "", ""})

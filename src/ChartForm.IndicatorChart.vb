@@ -3,9 +3,9 @@ Imports XYChartNet.XYChartNETCtl
 Partial Public Class ChartForm
     Inherits System.Windows.Forms.Form
 
-    Public Function ConfigureChart(ByVal [j] As Integer) As Object
+    Public Function BuildIndicatorChart(ByVal [j] As Integer) As Object
         Try
-            ConfigureChart()
+            ApplyChartStyle()
             [intra] = 0
 
             Label3.Visible = False

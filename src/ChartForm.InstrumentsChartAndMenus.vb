@@ -3,7 +3,7 @@ Imports System.Xml
 Partial Public Class ChartForm
     Inherits System.Windows.Forms.Form
 
-    Private Sub LoadChartData2(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub PlotInstrumentsChart(ByVal sender As System.Object, ByVal e As System.EventArgs)
         Dim SecInt As Integer
         Dim k As Integer = 0
         Dim CaseTimeXMLTmp As Date = DateTime.Today, ListBox1Test As New ArrayList, DA1TT As New ArrayList, DA1TT2 As New ArrayList, CmbSbj As New ArrayList
@@ -186,19 +186,19 @@ Partial Public Class ChartForm
 
     End Sub
 
-    Private Sub OnDiClick(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub OnDetailsViewClick(ByVal sender As System.Object, ByVal e As System.EventArgs)
 
         OpenDetailsView(Me, e)
 
     End Sub
 
-    Private Sub OnDxClick(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub OnPortfolioTableClick(ByVal sender As System.Object, ByVal e As System.EventArgs)
 
-        LoadReport(Me, e)
+        LoadPortfolioTable(Me, e)
 
     End Sub
 
-    Private Sub OnDjClick(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub OnSummaryViewClick(ByVal sender As System.Object, ByVal e As System.EventArgs)
 
         OpenSummaryView(Me, e)
 
@@ -207,175 +207,175 @@ Partial Public Class ChartForm
     Private Sub DisableGridAndReload(ByVal sender As System.Object, ByVal e As System.EventArgs)
 
         DataGridView1.Enabled = False
-        LoadReport2(Me, e)
+        LoadBuylistTable(Me, e)
 
     End Sub
 
-    Private Sub OnDkClick(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub OnListViewClick(ByVal sender As System.Object, ByVal e As System.EventArgs)
 
         OpenListView(Me, e)
 
     End Sub
 
-    Private Sub OnDnClick(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub OnNotesViewClick(ByVal sender As System.Object, ByVal e As System.EventArgs)
 
         OpenNotesView(Me, e)
 
     End Sub
 
-    Private Sub OnDpClick(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub OnOptionsViewClick(ByVal sender As System.Object, ByVal e As System.EventArgs)
 
         OpenOptionsView(Me, e)
 
     End Sub
 
-    Private Sub OnEaClick(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub OnWatchlistTableClick(ByVal sender As System.Object, ByVal e As System.EventArgs)
 
-        LoadQuotes(Me, e)
-
-    End Sub
-
-    Private Sub OnDqClick(ByVal sender As System.Object, ByVal e As System.EventArgs)
-
-        RefreshChart(Me, e)
+        LoadWatchlistTable(Me, e)
 
     End Sub
 
-    Private Sub OnEnClick(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub OnWatchlistGraphClick(ByVal sender As System.Object, ByVal e As System.EventArgs)
 
-        LoadChartData(Me, e)
-
-    End Sub
-
-    Private Sub OnEmClick(ByVal sender As System.Object, ByVal e As System.EventArgs)
-
-        BuildChart(Me, e)
+        PlotWatchlistChart(Me, e)
 
     End Sub
 
-    Private Sub OnFrClick(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub OnTradebookTableClick(ByVal sender As System.Object, ByVal e As System.EventArgs)
 
-        LoadReport2(Me, e)
-
-    End Sub
-
-    Private Sub OnLoadChartDataClick(ByVal sender As System.Object, ByVal e As System.EventArgs)
-
-        LoadChartData2(Me, e)
+        LoadTradebookTable(Me, e)
 
     End Sub
 
-    Private Sub HandleEfScroll(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub OnTradebookGraphClick(ByVal sender As System.Object, ByVal e As System.EventArgs)
+
+        BuildTradebookChart(Me, e)
+
+    End Sub
+
+    Private Sub OnBuylistTableClick(ByVal sender As System.Object, ByVal e As System.EventArgs)
+
+        LoadBuylistTable(Me, e)
+
+    End Sub
+
+    Private Sub OnBuylistGraphClick(ByVal sender As System.Object, ByVal e As System.EventArgs)
+
+        PlotInstrumentsChart(Me, e)
+
+    End Sub
+
+    Private Sub PlotOneMonthAndSetZoom(ByVal sender As System.Object, ByVal e As System.EventArgs)
 
         PlotOneMonth(Me, e)
         HScrollBar1.Value = 100 - _dayCount / 5
 
     End Sub
 
-    Private Sub HandleEgScroll(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub PlotThreeMonthsAndSetZoom(ByVal sender As System.Object, ByVal e As System.EventArgs)
 
         PlotThreeMonths(Me, e)
         HScrollBar1.Value = 100 - _dayCount / 5
 
     End Sub
 
-    Private Sub HandleEhScroll(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub PlotSixMonthsAndSetZoom(ByVal sender As System.Object, ByVal e As System.EventArgs)
 
         PlotSixMonths(Me, e)
         HScrollBar1.Value = 100 - _dayCount / 5
 
     End Sub
 
-    Private Sub HandleEiScroll(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub PlotOneYearAndSetZoom(ByVal sender As System.Object, ByVal e As System.EventArgs)
 
         PlotOneYear(Me, e)
         HScrollBar1.Value = 100 - _dayCount / 5
 
     End Sub
 
-    Private Sub HandleEjScroll(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub PlotTwoYearsAndSetZoom(ByVal sender As System.Object, ByVal e As System.EventArgs)
 
         PlotTwoYears(Me, e)
         HScrollBar1.Value = 0
 
     End Sub
 
-    Private Sub SelectModeTwo(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub ShowFranklinOscillator(ByVal sender As System.Object, ByVal e As System.EventArgs)
 
         If intra = 1 Then
-            BuildChart(2, nodintra, 1, 0)
+            BuildIntradayChart(2, nodintra, 1, 0)
         Else
-            ConfigureChart(2)
+            BuildIndicatorChart(2)
         End If
 
     End Sub
 
-    Private Sub SelectModeThree(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub ShowStochastic(ByVal sender As System.Object, ByVal e As System.EventArgs)
 
         If intra = 1 Then
-            BuildChart(3, nodintra, 1, 0)
+            BuildIntradayChart(3, nodintra, 1, 0)
         Else
-            ConfigureChart(3)
+            BuildIndicatorChart(3)
         End If
 
     End Sub
 
-    Private Sub SelectModeFour(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub ShowRelativeStrengthIndex(ByVal sender As System.Object, ByVal e As System.EventArgs)
 
         If intra = 1 Then
-            BuildChart(4, nodintra, 1, 0)
+            BuildIntradayChart(4, nodintra, 1, 0)
         Else
-            ConfigureChart(4)
+            BuildIndicatorChart(4)
         End If
 
     End Sub
 
-    Private Sub SelectModeFive(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub ShowAroonOscillator(ByVal sender As System.Object, ByVal e As System.EventArgs)
 
         If intra = 1 Then
-            BuildChart(5, nodintra, 1, 0)
+            BuildIntradayChart(5, nodintra, 1, 0)
         Else
-            ConfigureChart(5)
+            BuildIndicatorChart(5)
         End If
 
     End Sub
 
-    Private Sub SelectModeSix(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub ShowMacd(ByVal sender As System.Object, ByVal e As System.EventArgs)
 
         If intra = 1 Then
-            BuildChart(6, nodintra, 1, 0)
+            BuildIntradayChart(6, nodintra, 1, 0)
         Else
-            ConfigureChart(6)
+            BuildIndicatorChart(6)
         End If
 
     End Sub
 
-    Private Sub SelectModeSeven(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub ShowMoneyFlowIndex(ByVal sender As System.Object, ByVal e As System.EventArgs)
 
         If intra = 1 Then
-            BuildChart(7, nodintra, 1, 0)
+            BuildIntradayChart(7, nodintra, 1, 0)
         Else
-            ConfigureChart(7)
+            BuildIndicatorChart(7)
         End If
 
     End Sub
 
-    Private Sub SelectModeEight(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub ShowPriceRateOfChange(ByVal sender As System.Object, ByVal e As System.EventArgs)
 
         If intra = 1 Then
-            BuildChart(8, nodintra, 1, 0)
+            BuildIntradayChart(8, nodintra, 1, 0)
         Else
-            ConfigureChart(8)
+            BuildIndicatorChart(8)
         End If
 
     End Sub
 
-    Private Sub SelectModeNine(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub ShowChaikinMoneyFlow(ByVal sender As System.Object, ByVal e As System.EventArgs)
 
         If intra = 1 Then
-            BuildChart(9, nodintra, 1, 0)
+            BuildIntradayChart(9, nodintra, 1, 0)
         Else
-            ConfigureChart(9)
+            BuildIndicatorChart(9)
         End If
 
     End Sub
@@ -486,12 +486,12 @@ Partial Public Class ChartForm
         End If
     End Sub
 
-    Private Sub RefreshThenOnEa(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub ViewWatchlistTable(ByVal sender As System.Object, ByVal e As System.EventArgs)
 
         Try
 
             ClearListSelections()
-            LoadQuotes(Me, e)
+            LoadWatchlistTable(Me, e)
 
         Catch ex As Exception
 
@@ -499,12 +499,12 @@ Partial Public Class ChartForm
 
     End Sub
 
-    Private Sub RefreshThenOnDx(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub ViewPortfolioTable(ByVal sender As System.Object, ByVal e As System.EventArgs)
 
         Try
 
             ClearListSelections()
-            LoadReport(Me, e)
+            LoadPortfolioTable(Me, e)
 
         Catch ex As Exception
 
@@ -512,12 +512,12 @@ Partial Public Class ChartForm
 
     End Sub
 
-    Private Sub RefreshThenOnEn(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub ViewTradebookTable(ByVal sender As System.Object, ByVal e As System.EventArgs)
 
         Try
 
             ClearListSelections()
-            LoadChartData(Me, e)
+            LoadTradebookTable(Me, e)
 
         Catch ex As Exception
 
@@ -525,7 +525,7 @@ Partial Public Class ChartForm
 
     End Sub
 
-    Private Sub RefreshThenOnFa(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub ViewNewsChannels(ByVal sender As System.Object, ByVal e As System.EventArgs)
 
         Try
 

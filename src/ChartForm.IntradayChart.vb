@@ -3,7 +3,7 @@ Imports XYChartNet
 Partial Public Class ChartForm
     Inherits Form
 
-    Public Function BuildChart(ByVal j As Integer, Optional ByVal k As Integer = 0, Optional ByVal [as] As Integer = 0, Optional ByVal by As Integer = 0) As Object
+    Public Function BuildIntradayChart(ByVal j As Integer, Optional ByVal k As Integer = 0, Optional ByVal [as] As Integer = 0, Optional ByVal by As Integer = 0) As Object
 
         Dim hd2 As Integer = 0
         Dim n, m, d As Integer
@@ -122,7 +122,7 @@ Partial Public Class ChartForm
 
                 ToolStripStatusLabel2.Text = "Live System Disabled" : ToolStripProgressBar2.Value = 60
 
-                ConfigureChart()
+                ApplyChartStyle()
 
                 Label3.Visible = False
 

@@ -28,7 +28,7 @@ Partial Public Class ChartForm
                 Case 200
                     ToolStripStatusLabel2.Text = "last update:"
                     ToolStripProgressBar2.Value = 50
-                    ConfigureChart()
+                    ApplyChartStyle()
                     Timer1.Enabled = False
                     Timer2.Enabled = False
                     Timer3.Enabled = False
@@ -194,7 +194,7 @@ Partial Public Class ChartForm
 
         If LinkLabel1.Text = "intraday" Then
             PriceHistory.LoadBackfill(currentsymbol, 3)
-            BuildChart(nplot, 0, 0, 1)
+            BuildIntradayChart(nplot, 0, 0, 1)
             If nodintra / 3 <= 100 Then
 
                 HScrollBar1.Value = nodintra / 3
@@ -212,7 +212,7 @@ Partial Public Class ChartForm
         Try
             Timer1.Enabled = False : Timer2.Enabled = False : Timer3.Enabled = False : Timer4.Enabled = False
             If Now.Hour > 8 And Now.Hour < 17 Then
-                BuildChart(nplot, nodintra, 0, 0)
+                BuildIntradayChart(nplot, nodintra, 0, 0)
             Else
                 Timer5.Enabled = False
             End If

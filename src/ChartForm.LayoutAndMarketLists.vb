@@ -83,45 +83,45 @@ Partial Public Class ChartForm
             If intra = 1 Then
                 Select Case nplot
                     Case 1
-                        BuildChart(2, nodintra, 1, 0)
+                        BuildIntradayChart(2, nodintra, 1, 0)
                     Case 2
-                        BuildChart(3, nodintra, 1, 0)
+                        BuildIntradayChart(3, nodintra, 1, 0)
                     Case 3
-                        BuildChart(4, nodintra, 1, 0)
+                        BuildIntradayChart(4, nodintra, 1, 0)
                     Case 4
-                        BuildChart(5, nodintra, 1, 0)
+                        BuildIntradayChart(5, nodintra, 1, 0)
                     Case 5
-                        BuildChart(6, nodintra, 1, 0)
+                        BuildIntradayChart(6, nodintra, 1, 0)
                     Case 6
-                        BuildChart(7, nodintra, 1, 0)
+                        BuildIntradayChart(7, nodintra, 1, 0)
                     Case 7
-                        BuildChart(8, nodintra, 1, 0)
+                        BuildIntradayChart(8, nodintra, 1, 0)
                     Case 8
-                        BuildChart(9, nodintra, 1, 0)
+                        BuildIntradayChart(9, nodintra, 1, 0)
                     Case 9
-                        BuildChart(2, nodintra, 1, 0)
+                        BuildIntradayChart(2, nodintra, 1, 0)
                 End Select
             Else
                 If ContextMenuStrip1.Items(0).Enabled Then
                     Select Case nplot
                         Case 1
-                            ConfigureChart(2)
+                            BuildIndicatorChart(2)
                         Case 2
-                            ConfigureChart(3)
+                            BuildIndicatorChart(3)
                         Case 3
-                            ConfigureChart(4)
+                            BuildIndicatorChart(4)
                         Case 4
-                            ConfigureChart(5)
+                            BuildIndicatorChart(5)
                         Case 5
-                            ConfigureChart(6)
+                            BuildIndicatorChart(6)
                         Case 6
-                            ConfigureChart(7)
+                            BuildIndicatorChart(7)
                         Case 7
-                            ConfigureChart(8)
+                            BuildIndicatorChart(8)
                         Case 8
-                            ConfigureChart(9)
+                            BuildIndicatorChart(9)
                         Case 9
-                            ConfigureChart(2)
+                            BuildIndicatorChart(2)
                     End Select
                 End If
             End If

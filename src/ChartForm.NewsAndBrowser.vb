@@ -313,6 +313,6 @@ Partial Public Class ChartForm
     Private Sub ResetAndStop(ByVal sender As Object, ByVal e As EventArgs)
         news = 0
         WebBrowser1.Stop()
-        LoadReport(Me, e)
+        LoadPortfolioTable(Me, e)
     End Sub
 End Class

@@ -4,7 +4,7 @@ Imports XYChartNet
 Partial Public Class ChartForm
     Inherits System.Windows.Forms.Form
 
-    Private Sub LoadReport(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub LoadPortfolioTable(ByVal sender As System.Object, ByVal e As System.EventArgs)
         Dim n As Integer = 0
         Dim d As Double = 0
         Dim u As Double = 0
@@ -227,18 +227,18 @@ Partial Public Class ChartForm
         End Try
     End Sub
 
-    Private Sub RunRefresh(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub OnTradebookButtonClick(ByVal sender As System.Object, ByVal e As System.EventArgs)
         Try
-            LoadChartData(Me, e)
+            LoadTradebookTable(Me, e)
         Catch ex As Exception
         End Try
     End Sub
 
-    Private Sub BeginLoad(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub OnPortfolioButtonClick(ByVal sender As System.Object, ByVal e As System.EventArgs)
 
         Try
             DataGridView1.Enabled = False
-            LoadReport(Me, e)
+            LoadPortfolioTable(Me, e)
         Catch ex As Exception
         End Try
 

@@ -74,7 +74,7 @@ Partial Public Class ChartForm
                 XyChartNETCtl.Title.Label = name
                 currentsymbol = symbol
                 currentname = name
-                ichartsid = BuildChart(nplot, _dayCount)
+                ichartsid = BuildDailyChart(nplot, _dayCount)
                 If ichartsid = 1 Then
 
                     XyChartNETCtl.BringToFront()

@@ -6,7 +6,7 @@ Imports System.Xml
 Partial Public Class ChartForm
     Inherits System.Windows.Forms.Form
 
-    Private Sub LoadChartData(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub LoadTradebookTable(ByVal sender As System.Object, ByVal e As System.EventArgs)
         Try
 
 
@@ -160,7 +160,7 @@ Partial Public Class ChartForm
             If intra > 0 Then
                 XyChartNETCtl.Enabled = False
                 If (nodintra / 3) <= 100 Then
-                    BuildChart(nplot, (HScrollBar1.Value) * 3, 1, 0)
+                    BuildIntradayChart(nplot, (HScrollBar1.Value) * 3, 1, 0)
                     HScrollBar1.Value = (nodintra / 3)
                 End If
                 XyChartNETCtl.Enabled = True
@@ -170,10 +170,10 @@ Partial Public Class ChartForm
             If ContextMenuStrip1.Items(0).Enabled = True Then
                 XyChartNETCtl.Enabled = False
                 If (_dayCount / 5) < 100 Then
-                    BuildChart(nplot, 500 - (HScrollBar1.Value * 5))
+                    BuildDailyChart(nplot, 500 - (HScrollBar1.Value * 5))
                     HScrollBar1.Value = 100 - (_dayCount / 5)
                 ElseIf _dayCount >= 500 Then
-                    BuildChart(nplot, 499)
+                    BuildDailyChart(nplot, 499)
                     HScrollBar1.Value = 0
                 End If
                 XyChartNETCtl.Enabled = True
@@ -194,13 +194,13 @@ Partial Public Class ChartForm
             If intra > 0 Then
                 XyChartNETCtl.Enabled = False
                 If e.Delta > 0 And nodintra < 300 Then
-                    BuildChart(nplot, nodintra + e.Delta * 0.1, 1, 0)
+                    BuildIntradayChart(nplot, nodintra + e.Delta * 0.1, 1, 0)
                 ElseIf e.Delta > 0 And nodintra > 300 Then
-                    BuildChart(nplot, 300, 1, 0)
+                    BuildIntradayChart(nplot, 300, 1, 0)
                 ElseIf e.Delta < 0 And nodintra < 60 Then
-                    BuildChart(nplot, 0, 1, 0)
+                    BuildIntradayChart(nplot, 0, 1, 0)
                 ElseIf e.Delta < 0 And nodintra >= 60 Then
-                    BuildChart(nplot, nodintra + e.Delta * 0.1, 1, 0)
+                    BuildIntradayChart(nplot, nodintra + e.Delta * 0.1, 1, 0)
                 End If
 
                 If (nodintra / 3) <= 100 Then
@@ -214,12 +214,12 @@ Partial Public Class ChartForm
             If ContextMenuStrip1.Items(0).Enabled = True Then
                 XyChartNETCtl.Enabled = False
                 If (_dayCount > (e.Delta * 0.2) And _dayCount < 500) Then
-                    BuildChart(nplot, _dayCount - (e.Delta * 0.1))
+                    BuildDailyChart(nplot, _dayCount - (e.Delta * 0.1))
                     If (_dayCount / 5) < 100 Then
                         HScrollBar1.Value = 100 - (_dayCount / 5)
                     End If
                 ElseIf _dayCount >= 500 Then
-                    BuildChart(nplot, 499)
+                    BuildDailyChart(nplot, 499)
                     HScrollBar1.Value = 0
                 End If
                 XyChartNETCtl.Enabled = True

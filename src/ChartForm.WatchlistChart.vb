@@ -11,7 +11,7 @@ Partial Public Class ChartForm
 #End Region
 
 #Region "Download watch list data into chart"
-    Private Sub RefreshChart(ByVal j As Object, ByVal k As System.EventArgs)
+    Private Sub PlotWatchlistChart(ByVal j As Object, ByVal k As System.EventArgs)
         Dim sample As Integer = 2
         Dim i As Integer
         Dim dateFrom As Date
@@ -174,7 +174,7 @@ Partial Public Class ChartForm
             Timer5.Enabled = False
 
             If (Not ContextMenuStrip1.Items(0).Enabled) And Now.Hour < 17 Then
-                Call RefreshChart(Me, e)
+                Call PlotWatchlistChart(Me, e)
             Else
                 'disable timer2
                 Timer2.Enabled = False

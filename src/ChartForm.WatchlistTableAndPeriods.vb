@@ -5,7 +5,7 @@ Partial Public Class ChartForm
     Inherits Form
 
 
-    Private Sub LoadQuotes(ByVal j As Object, ByVal k As EventArgs)
+    Private Sub LoadWatchlistTable(ByVal j As Object, ByVal k As EventArgs)
 
         Try
             news = 0
@@ -231,10 +231,10 @@ Partial Public Class ChartForm
 
     End Sub
 
-    Private Sub LoadQuotesSafely(ByVal j As Object, ByVal k As EventArgs)
+    Private Sub OnWatchlistButtonClick(ByVal j As Object, ByVal k As EventArgs)
         Try
             DataGridView1.Enabled = False
-            LoadQuotes(Me, k)
+            LoadWatchlistTable(Me, k)
         Catch ex As Exception
         End Try
     End Sub
@@ -246,11 +246,11 @@ Partial Public Class ChartForm
             Timer4.Enabled = False
             Timer5.Enabled = False
             If filename = StringDecoder.DecodeString("") And Now().Hour < 17 Then
-                LoadReport(Me, k)
+                LoadPortfolioTable(Me, k)
             ElseIf filename = StringDecoder.DecodeString("") And Now().Hour < 17 Then
-                LoadQuotes(Me, k)
+                LoadWatchlistTable(Me, k)
             ElseIf filename = StringDecoder.DecodeString("") And Now().Hour < 17 Then
-                LoadReport2(Me, k)
+                LoadBuylistTable(Me, k)
             End If
         Catch ex As Exception
         End Try
@@ -275,10 +275,10 @@ Partial Public Class ChartForm
             If intra > 0 Then
                 XyChartNETCtl.Enabled = False
                 LoadSymbolChart(currentsymbol, currentname)
-                BuildChart(nplot, 21)
+                BuildDailyChart(nplot, 21)
             Else
                 XyChartNETCtl.Enabled = False
-                BuildChart(nplot, 21)
+                BuildDailyChart(nplot, 21)
 
                 XyChartNETCtl.Enabled = True
 
@@ -297,10 +297,10 @@ Partial Public Class ChartForm
             If intra > 0 Then
                 XyChartNETCtl.Enabled = False
                 LoadSymbolChart(currentsymbol, currentname)
-                BuildChart(nplot, 63)
+                BuildDailyChart(nplot, 63)
             Else
                 XyChartNETCtl.Enabled = False
-                BuildChart(nplot, 63)
+                BuildDailyChart(nplot, 63)
 
                 XyChartNETCtl.Enabled = True
 
@@ -319,10 +319,10 @@ Partial Public Class ChartForm
             If intra > 0 Then
                 XyChartNETCtl.Enabled = False
                 LoadSymbolChart(currentsymbol, currentname)
-                BuildChart(nplot, 125)
+                BuildDailyChart(nplot, 125)
             Else
                 XyChartNETCtl.Enabled = False
-                BuildChart(nplot, 125)
+                BuildDailyChart(nplot, 125)
 
                 XyChartNETCtl.Enabled = True
 
@@ -342,10 +342,10 @@ Partial Public Class ChartForm
                 XyChartNETCtl.Enabled = False
 
                 LoadSymbolChart(currentsymbol, currentname)
-                BuildChart(nplot, 250)
+                BuildDailyChart(nplot, 250)
             Else
                 XyChartNETCtl.Enabled = False
-                BuildChart(nplot, 250)
+                BuildDailyChart(nplot, 250)
 
                 XyChartNETCtl.Enabled = True
 
@@ -362,10 +362,10 @@ Partial Public Class ChartForm
             If intra > 0 Then
                 XyChartNETCtl.Enabled = False
                 LoadSymbolChart(currentsymbol, currentname)
-                BuildChart(nplot, 500)
+                BuildDailyChart(nplot, 500)
             Else
                 XyChartNETCtl.Enabled = False
-                BuildChart(nplot, 500)
+                BuildDailyChart(nplot, 500)
 
                 XyChartNETCtl.Enabled = True
 

@@ -291,18 +291,18 @@ Partial Class ChartForm
     ''' </summary>
     Private numbase As Object
     ''' <summary>
-    ''' Field initializers run before the constructor body, so both objects already exist when bm()
+    ''' Field initializers run before the constructor body, so both objects already exist when InitializeComponent()
     ''' is called.
     ''' </summary>
     Private _xmlDoc As New System.Xml.XmlDocument()
     Private _fontCollection As New System.Drawing.Text.PrivateFontCollection()
 
     ''' <summary>
-    ''' The constructor does no work of its own beyond calling bm(). Every field above has already
+    ''' The constructor does no work of its own beyond calling InitializeComponent(). Every field above has already
     ''' been initialized by the time that call runs.
     ''' </summary>
     Public Sub New()
-        bm()
+        InitializeComponent()
     End Sub
 
 End Class

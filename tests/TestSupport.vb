@@ -1,6 +1,6 @@
 ''' <summary>
 ''' What the tests share: the stand-in server's data folder, a working folder for the files the
-''' program reads by name, the main window as bm() builds it, and the closing of message boxes.
+''' program reads by name, the main window as InitializeComponent() builds it, and the closing of message boxes.
 ''' </summary>
 Module TestSupport
 
