@@ -213,10 +213,10 @@ Partial Public Class ChartForm
                     End If
                 ElseIf plotType = 3 Then
                     DataArray(row, 6) = oaDate
-                    DataArray(row, 7) = StockStatistics.GetRatio(offset + emax)
+                    DataArray(row, 7) = StochasticOscillator.GetFastStochastic(offset + emax)
                     DataArray(row, 8) = oaDate
-                    DataArray(row, 9) = StockStatistics.GetAverage(offset + emax)
-                    If StockStatistics.GetRatio(offset + emax) = 1.79E+308 Then
+                    DataArray(row, 9) = StochasticOscillator.GetSlowStochastic(offset + emax)
+                    If StochasticOscillator.GetFastStochastic(offset + emax) = 1.79E+308 Then
                         unavailable = plotType
                     End If
                 ElseIf plotType = 4 Then
@@ -253,8 +253,8 @@ Partial Public Class ChartForm
                     End If
                 ElseIf plotType = 9 Then
                     DataArray(row, 6) = oaDate
-                    DataArray(row, 7) = MoneyFlowCalculator.GetMoneyFlow(offset + emax)
-                    If MoneyFlowCalculator.GetMoneyFlow(offset + emax) = 1.79E+308 Then
+                    DataArray(row, 7) = ChaikinMoneyFlowCalculator.GetChaikinMoneyFlow(offset + emax)
+                    If ChaikinMoneyFlowCalculator.GetChaikinMoneyFlow(offset + emax) = 1.79E+308 Then
                         unavailable = plotType
                     End If
                 End If

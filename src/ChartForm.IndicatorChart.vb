@@ -232,10 +232,10 @@ Partial Public Class ChartForm
 
                     Case 3
                         DataArray(s, 6) = [v]
-                        DataArray(s, 7) = StockStatistics.GetRatio(CInt([index] + [emax]))
+                        DataArray(s, 7) = StochasticOscillator.GetFastStochastic(CInt([index] + [emax]))
                         DataArray(s, 8) = [v]
-                        DataArray(s, 9) = StockStatistics.GetAverage(CInt([index] + [emax]))
-                        If StockStatistics.GetRatio(CInt([index] + [emax])) = 1.79E+308 Then
+                        DataArray(s, 9) = StochasticOscillator.GetSlowStochastic(CInt([index] + [emax]))
+                        If StochasticOscillator.GetFastStochastic(CInt([index] + [emax])) = 1.79E+308 Then
                             [t] = [j]
                             Exit Select
 
@@ -292,8 +292,8 @@ Partial Public Class ChartForm
 
                     Case 9
                         DataArray(s, 6) = [v]
-                        DataArray(s, 7) = MoneyFlowCalculator.GetMoneyFlow(CInt([index] + [emax]))
-                        If MoneyFlowCalculator.GetMoneyFlow(CInt([index] + [emax])) = 1.79E+308 Then
+                        DataArray(s, 7) = ChaikinMoneyFlowCalculator.GetChaikinMoneyFlow(CInt([index] + [emax]))
+                        If ChaikinMoneyFlowCalculator.GetChaikinMoneyFlow(CInt([index] + [emax])) = 1.79E+308 Then
                             [t] = [j]
                             Exit Select
 

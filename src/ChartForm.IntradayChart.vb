@@ -47,12 +47,12 @@ Partial Public Class ChartForm
                     MovingAverageCalculator.ComputeIndicators(50, 25, 5)
                     MacdIndicator.ComputeMacd()
                     ToolStripProgressBar2.Value = 40
-                    StockStatistics.ComputeIndicators(30, 16)
+                    StochasticOscillator.ComputeStochastic(30, 16)
                     RsiModule.ComputeRsi(14)
                     AroonCalculator.CalculateAroon(25)
                     MfiIndicator.ComputeMoneyFlowIndex(14)
                     RateOfChangeModule.ComputeRateOfChange(12)
-                    MoneyFlowCalculator.CalculateMoneyFlow(21)
+                    ChaikinMoneyFlowCalculator.CalculateChaikinMoneyFlow(21)
                 End If
 
                 Dim dsd As Date = PriceHistory.GetDate(PriceHistory.GetCount() - 1)
@@ -473,10 +473,10 @@ Partial Public Class ChartForm
                         If MovingAverageCalculator.GetDeviationPercent(hd2 + emax) = 1.79E+308 Then gnd = j
                     ElseIf j = 3 Then
                         DataArray(n, (6)) = dt_hour
-                        DataArray(n, (7)) = StockStatistics.GetRatio(hd2 + nd)
+                        DataArray(n, (7)) = StochasticOscillator.GetFastStochastic(hd2 + nd)
                         DataArray(n, (8)) = dt_hour
-                        DataArray(n, (9)) = StockStatistics.GetAverage(hd2 + nd)
-                        If StockStatistics.GetRatio(hd2 + emax) = 1.79E+308 Then gnd = j
+                        DataArray(n, (9)) = StochasticOscillator.GetSlowStochastic(hd2 + nd)
+                        If StochasticOscillator.GetFastStochastic(hd2 + emax) = 1.79E+308 Then gnd = j
                     ElseIf j = 4 Then
                         DataArray(n, (6)) = dt_hour
                         DataArray(n, (7)) = RsiModule.GetRsiAt(hd2 + nd)
@@ -501,8 +501,8 @@ Partial Public Class ChartForm
                         If RateOfChangeModule.GetRocAt(hd2 + emax) = 1.79E+308 Then gnd = j
                     ElseIf j = 9 Then
                         DataArray(n, (6)) = dt_hour
-                        DataArray(n, (7)) = MoneyFlowCalculator.GetMoneyFlow(hd2 + nd)
-                        If MoneyFlowCalculator.GetMoneyFlow(hd2 + emax) = 1.79E+308 Then gnd = j
+                        DataArray(n, (7)) = ChaikinMoneyFlowCalculator.GetChaikinMoneyFlow(hd2 + nd)
+                        If ChaikinMoneyFlowCalculator.GetChaikinMoneyFlow(hd2 + emax) = 1.79E+308 Then gnd = j
                     End If
 
                     hd2 = hd2 + 1

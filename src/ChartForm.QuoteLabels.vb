@@ -143,8 +143,8 @@ Partial Public Class ChartForm
 
             franklin = MovingAverageCalculator.GetDeviationPercent(lcount)
             franklin1 = MovingAverageCalculator.GetDeviationPercent(lcount - 1)
-            fastoc = StockStatistics.GetRatio(lcount)
-            slowstoc = StockStatistics.GetAverage(lcount)
+            fastoc = StochasticOscillator.GetFastStochastic(lcount)
+            slowstoc = StochasticOscillator.GetSlowStochastic(lcount)
             rsindex = RsiModule.GetRsiAt(lcount)
             rsindex1 = RsiModule.GetRsiAt(lcount - 1)
             aroos = AroonCalculator.GetAroonOscillator(lcount)
@@ -155,8 +155,8 @@ Partial Public Class ChartForm
             mfindex1 = MfiIndicator.GetMoneyFlow(lcount - 1)
             prate = RateOfChangeModule.GetRocAt(lcount)
             prate1 = RateOfChangeModule.GetRocAt(lcount - 1)
-            cmflow = MoneyFlowCalculator.GetMoneyFlow(lcount)
-            cmflow1 = MoneyFlowCalculator.GetMoneyFlow(lcount - 1)
+            cmflow = ChaikinMoneyFlowCalculator.GetChaikinMoneyFlow(lcount)
+            cmflow1 = ChaikinMoneyFlowCalculator.GetChaikinMoneyFlow(lcount - 1)
 
             'caption convert to 2 decimal
             Dim location As Int32 = lablast.IndexOf("/")

@@ -56,7 +56,7 @@ Partial Public Class ChartForm
                 ToolStripProgressBar2.Value = 50
                 MacdIndicator.ComputeMacd()
                 ToolStripProgressBar2.Value = 60
-                StockStatistics.ComputeIndicators(30, 16)
+                StochasticOscillator.ComputeStochastic(30, 16)
                 ToolStripProgressBar2.Value = 70
                 RsiModule.ComputeRsi(14)
                 ToolStripProgressBar2.Value = 75
@@ -68,7 +68,7 @@ Partial Public Class ChartForm
                 ToolStripProgressBar2.Value = 90
                 RateOfChangeModule.ComputeRateOfChange(12)
                 ToolStripProgressBar2.Value = 95
-                MoneyFlowCalculator.CalculateMoneyFlow(21)
+                ChaikinMoneyFlowCalculator.CalculateChaikinMoneyFlow(21)
                 ToolStripProgressBar2.Value = 100
                 ToolStripProgressBar2.Visible = False
                 XyChartNETCtl.Title.Label = name

@@ -34,9 +34,9 @@ Public Class DailyChartTests
         Using form = ChartOf("SWITCH", 200)
             Dim items As ToolStripItemCollection = form.ToolStripMenuItem1.DropDownItems
             Dim readers As Func(Of Integer, Object)() = {
-                Function(i) MovingAverageCalculator.GetDeviationPercent(i), Function(i) StockStatistics.GetRatio(i),
+                Function(i) MovingAverageCalculator.GetDeviationPercent(i), Function(i) StochasticOscillator.GetFastStochastic(i),
                 Function(i) RsiModule.GetRsiAt(i), Function(i) AroonCalculator.GetAroonOscillator(i), Function(i) MacdIndicator.GetMacd(i),
-                Function(i) MfiIndicator.GetMoneyFlow(i), Function(i) RateOfChangeModule.GetRocAt(i), Function(i) MoneyFlowCalculator.GetMoneyFlow(i)}
+                Function(i) MfiIndicator.GetMoneyFlow(i), Function(i) RateOfChangeModule.GetRocAt(i), Function(i) ChaikinMoneyFlowCalculator.GetChaikinMoneyFlow(i)}
             Dim profiles As Integer() = {5, 5, 4, 4, 5, 4, 4, 4}
             For mode As Integer = 0 To 7
                 Assert.Equal(0, Run(Sub() items(mode + 1).PerformClick()))

@@ -112,19 +112,19 @@ Public Class IndicatorTests
     <Fact>
     Public Sub FastAndSlowStochastic()
         Load("STOCH", AddressOf Saw)
-        StockStatistics.ComputeIndicators(30, 16)
-        Assert.Equal(Flag, StockStatistics.GetRatio(28))
-        Assert.Equal(100.0 * 10 / 30, StockStatistics.GetRatio(29), 9)
-        Assert.Equal(100.0, StockStatistics.GetRatio(31), 9)
-        Assert.Equal(0.0, StockStatistics.GetRatio(32), 9)
-        Assert.Equal(Flag, StockStatistics.GetAverage(43))
-        Assert.Equal(50.0, StockStatistics.GetAverage(44), 9)
+        StochasticOscillator.ComputeStochastic(30, 16)
+        Assert.Equal(Flag, StochasticOscillator.GetFastStochastic(28))
+        Assert.Equal(100.0 * 10 / 30, StochasticOscillator.GetFastStochastic(29), 9)
+        Assert.Equal(100.0, StochasticOscillator.GetFastStochastic(31), 9)
+        Assert.Equal(0.0, StochasticOscillator.GetFastStochastic(32), 9)
+        Assert.Equal(Flag, StochasticOscillator.GetSlowStochastic(43))
+        Assert.Equal(50.0, StochasticOscillator.GetSlowStochastic(44), 9)
         ' Three-day slow values: day 16 averages the fast 200 / 3, 100 and 0 of days 14 to 16.
-        StockStatistics.ComputeIndicators(13, 3)
-        Assert.Equal(500 / 9, StockStatistics.GetAverage(16), 9)
-        StockStatistics.ComputeIndicators(14, 3)
-        Assert.Equal(100 / 3, StockStatistics.GetShortRatio(13), 9)
-        Assert.Equal(500 / 9, StockStatistics.GetShortAverage(16), 9)
+        StochasticOscillator.ComputeStochastic(13, 3)
+        Assert.Equal(500 / 9, StochasticOscillator.GetSlowStochastic(16), 9)
+        StochasticOscillator.ComputeStochastic(14, 3)
+        Assert.Equal(100 / 3, StochasticOscillator.GetFastStochastic14(13), 9)
+        Assert.Equal(500 / 9, StochasticOscillator.GetSlowStochastic14(16), 9)
     End Sub
 
     <Fact>
@@ -187,10 +187,10 @@ Public Class IndicatorTests
     <Fact>
     Public Sub ChaikinMoneyFlowOfTwentyOneDays()
         Load("CMF", AddressOf Saw)
-        MoneyFlowCalculator.CalculateMoneyFlow(21)
+        ChaikinMoneyFlowCalculator.CalculateChaikinMoneyFlow(21)
         ' Each close stands 3 above its low and 1 below its high: a multiplier of (3 - 1) / 4.
-        Assert.Equal(Flag, MoneyFlowCalculator.GetMoneyFlow(19))
-        Assert.Equal(0.5, MoneyFlowCalculator.GetMoneyFlow(20), 9)
+        Assert.Equal(Flag, ChaikinMoneyFlowCalculator.GetChaikinMoneyFlow(19))
+        Assert.Equal(0.5, ChaikinMoneyFlowCalculator.GetChaikinMoneyFlow(20), 9)
     End Sub
 
     <Fact>

@@ -175,13 +175,13 @@ End Module
 ''' <summary>
 ''' CMF Calculation Chaikin Money Flow Technical Indicators
 ''' </summary>
-Module MoneyFlowCalculator
+Module ChaikinMoneyFlowCalculator
     Private CMF As New ArrayList
     ''' <summary>
     ''' CMF = ((Close - Low) - (High - Close)) / (High - Low) * VOLUME
     ''' CMF = sum of CMF()/sum of Volume()
     ''' </summary>
-    Public Function CalculateMoneyFlow(ByVal SelectLength As Integer)
+    Public Function CalculateChaikinMoneyFlow(ByVal SelectLength As Integer)
 
 
         Dim i As Integer = 0
@@ -251,7 +251,7 @@ Module MoneyFlowCalculator
     '''  CMF More than -2 and Less than 2  Return CMF
     '''  Otherwise Return 1.79*(10^308)
     ''' </summary>
-    Public Function GetMoneyFlow(ByVal index As Integer)
+    Public Function GetChaikinMoneyFlow(ByVal index As Integer)
         Try
 
             If CMF(index) > -2 And CMF(index) < 2 Then
