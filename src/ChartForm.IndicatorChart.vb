@@ -3,10 +3,10 @@ Imports XYChartNet.XYChartNETCtl
 Partial Public Class ChartForm
     Inherits System.Windows.Forms.Form
 
-    Public Function BuildIndicatorChart(ByVal [j] As Integer) As Object
+    Public Function BuildIndicatorChart(ByVal j As Integer) As Object
         Try
             ApplyChartStyle()
-            [intra] = 0
+            intra = 0
 
             Label3.Visible = False
             With Me.XyChartNETCtl
@@ -30,8 +30,8 @@ Partial Public Class ChartForm
                         .LabelColor = Color.Black
                         .TicksColor = Color.Black
                         .FormatStyle = FormatStyles.DateTimeMode
-                        .DateTimeFormat = ("MM/dd")
-                        .Label = ("")
+                        .DateTimeFormat = "MM/dd"
+                        .Label = ""
                         .ScaleMode = ScaleModes.Custom
                     End With
                 End With
@@ -40,7 +40,7 @@ Partial Public Class ChartForm
                 With .YAxis(0)
                     With .Scale
                         .Visible = True
-                        .LabelVertical = ("")
+                        .LabelVertical = ""
                         .LabelColor = Color.Black
                         .TicksColor = Color.Black
                         .ScaleMode = ScaleModes.Custom
@@ -118,183 +118,183 @@ Partial Public Class ChartForm
                     .LineColor = Color.Red
                 End With
 
-                Dim [sampleCount] As Object = PriceHistory.GetCount() - [emax]
-                .Profile(0).NumSamples = [sampleCount]
-                .Profile(1).NumSamples = [sampleCount]
-                .Profile(2).NumSamples = [sampleCount]
-                .Profile(3).NumSamples = [sampleCount]
-                .Profile(4).NumSamples = [sampleCount]
+                Dim sampleCount As Object = PriceHistory.GetCount() - emax
+                .Profile(0).NumSamples = sampleCount
+                .Profile(1).NumSamples = sampleCount
+                .Profile(2).NumSamples = sampleCount
+                .Profile(3).NumSamples = sampleCount
+                .Profile(4).NumSamples = sampleCount
 
-                .Profile(0).Label = ("")
-                .Profile(1).Label = ("")
-                .Profile(2).Label = ("")
+                .Profile(0).Label = ""
+                .Profile(1).Label = ""
+                .Profile(2).Label = ""
             End With
 
-            Dim [s] As Integer
-            Dim [index] As Integer
-            Dim [t] As Integer
+            Dim s As Integer
+            Dim index As Integer
+            Dim t As Integer
 
             With XyChartNETCtl
-                Select Case [j]
+                Select Case j
                     Case 1
                         .NumProfiles = 5
                         ReDim DataArray(.Profile(1).NumSamples, (2 * .NumProfiles) - 1)
-                        .YAxis(1).Scale.LabelVertical = ("")
-                        .Profile(3).Label = ("")
-                        .Profile(4).Label = ("")
+                        .YAxis(1).Scale.LabelVertical = ""
+                        .Profile(3).Label = ""
+                        .Profile(4).Label = ""
                     Case 2
                         .NumProfiles = 5
                         ReDim DataArray(.Profile(1).NumSamples, (2 * .NumProfiles) - 1)
-                        .YAxis(1).Scale.LabelVertical = ("")
-                        .Profile(3).Label = ("")
-                        .Profile(4).Label = ("")
+                        .YAxis(1).Scale.LabelVertical = ""
+                        .Profile(3).Label = ""
+                        .Profile(4).Label = ""
                     Case 3
                         .NumProfiles = 5
                         ReDim DataArray(.Profile(1).NumSamples, (2 * .NumProfiles) - 1)
-                        .YAxis(1).Scale.LabelVertical = ("")
-                        .Profile(3).Label = ("")
-                        .Profile(4).Label = ("")
+                        .YAxis(1).Scale.LabelVertical = ""
+                        .Profile(3).Label = ""
+                        .Profile(4).Label = ""
                     Case 4
                         .NumProfiles = 4
                         ReDim DataArray(.Profile(1).NumSamples, (2 * .NumProfiles) - 1)
-                        .YAxis(1).Scale.LabelVertical = ("")
-                        .Profile(3).Label = ("")
+                        .YAxis(1).Scale.LabelVertical = ""
+                        .Profile(3).Label = ""
 
                     Case 5
                         .NumProfiles = 4
                         ReDim DataArray(.Profile(1).NumSamples, (2 * .NumProfiles) - 1)
-                        .YAxis(1).Scale.LabelVertical = ("")
-                        .Profile(3).Label = ("")
+                        .YAxis(1).Scale.LabelVertical = ""
+                        .Profile(3).Label = ""
 
                     Case 6
                         .NumProfiles = 5
                         ReDim DataArray(.Profile(1).NumSamples, (2 * .NumProfiles) - 1)
-                        .YAxis(1).Scale.LabelVertical = ("")
-                        .Profile(3).Label = ("")
-                        .Profile(4).Label = ("")
+                        .YAxis(1).Scale.LabelVertical = ""
+                        .Profile(3).Label = ""
+                        .Profile(4).Label = ""
                     Case 7
                         .NumProfiles = 4
                         ReDim DataArray(.Profile(1).NumSamples, (2 * .NumProfiles) - 1)
-                        .YAxis(1).Scale.LabelVertical = ("")
-                        .Profile(3).Label = ("")
+                        .YAxis(1).Scale.LabelVertical = ""
+                        .Profile(3).Label = ""
 
                     Case 8
                         .NumProfiles = 4
                         ReDim DataArray(.Profile(1).NumSamples, (2 * .NumProfiles) - 1)
-                        .YAxis(1).Scale.LabelVertical = ("")
-                        .Profile(3).Label = ("")
+                        .YAxis(1).Scale.LabelVertical = ""
+                        .Profile(3).Label = ""
 
                     Case 9
                         .NumProfiles = 4
                         ReDim DataArray(.Profile(1).NumSamples, (2 * .NumProfiles) - 1)
-                        .YAxis(1).Scale.LabelVertical = ("")
-                        .Profile(3).Label = ("")
+                        .YAxis(1).Scale.LabelVertical = ""
+                        .Profile(3).Label = ""
                 End Select
             End With
 
-            Dim [h] As Object
+            Dim h As Object
 
-            For Each [h] In PriceHistory.GetDateRange(CInt([emax]), CInt(PriceHistory.GetCount() - [emax]))
+            For Each h In PriceHistory.GetDateRange(CInt(emax), CInt(PriceHistory.GetCount() - emax))
 
-                Dim [v] As Object = CDate([h]).ToOADate
+                Dim v As Object = CDate(h).ToOADate
 
-                DataArray(s, 0) = [v]
-                DataArray(s, 1) = PriceHistory.GetClose(CInt([index] + [emax]))
+                DataArray(s, 0) = v
+                DataArray(s, 1) = PriceHistory.GetClose(CInt(index + emax))
 
-                DataArray(s, 2) = [v]
-                DataArray(s, 3) = EmaCalculator.GetEmaSeriesValue(12, CInt([index] + [emax]))
+                DataArray(s, 2) = v
+                DataArray(s, 3) = EmaCalculator.GetEmaSeriesValue(12, CInt(index + emax))
 
-                DataArray(s, 4) = [v]
-                DataArray(s, 5) = EmaCalculator.GetEmaSeriesValue(26, CInt([index] + [emax]))
+                DataArray(s, 4) = v
+                DataArray(s, 5) = EmaCalculator.GetEmaSeriesValue(26, CInt(index + emax))
 
-                Select Case [j]
+                Select Case j
                     Case 1
-                        DataArray(s, 6) = [v]
-                        DataArray(s, 7) = MovingAverageCalculator.GetMaValue(CInt([index] + [emax]))
-                        DataArray(s, 8) = [v]
-                        DataArray(s, 9) = MovingAverageCalculator.GetEmaValue(CInt([index] + [emax]))
-                        If MovingAverageCalculator.GetMaValue(CInt([index] + [emax])) = 1.79E+308 Then
-                            [t] = [j]
+                        DataArray(s, 6) = v
+                        DataArray(s, 7) = MovingAverageCalculator.GetMaValue(CInt(index + emax))
+                        DataArray(s, 8) = v
+                        DataArray(s, 9) = MovingAverageCalculator.GetEmaValue(CInt(index + emax))
+                        If MovingAverageCalculator.GetMaValue(CInt(index + emax)) = 1.79E+308 Then
+                            t = j
                             Exit Select
 
                         End If
 
                     Case 2
-                        DataArray(s, 6) = [v]
-                        DataArray(s, 7) = MovingAverageCalculator.GetDeviationPercent(CInt([index] + [emax]))
-                        DataArray(s, 8) = [v]
+                        DataArray(s, 6) = v
+                        DataArray(s, 7) = MovingAverageCalculator.GetDeviationPercent(CInt(index + emax))
+                        DataArray(s, 8) = v
                         DataArray(s, 9) = 0
-                        If MovingAverageCalculator.GetDeviationPercent(CInt([index] + [emax])) = 1.79E+308 Then
-                            [t] = [j]
+                        If MovingAverageCalculator.GetDeviationPercent(CInt(index + emax)) = 1.79E+308 Then
+                            t = j
                             Exit Select
 
                         End If
 
                     Case 3
-                        DataArray(s, 6) = [v]
-                        DataArray(s, 7) = StochasticOscillator.GetFastStochastic(CInt([index] + [emax]))
-                        DataArray(s, 8) = [v]
-                        DataArray(s, 9) = StochasticOscillator.GetSlowStochastic(CInt([index] + [emax]))
-                        If StochasticOscillator.GetFastStochastic(CInt([index] + [emax])) = 1.79E+308 Then
-                            [t] = [j]
+                        DataArray(s, 6) = v
+                        DataArray(s, 7) = StochasticOscillator.GetFastStochastic(CInt(index + emax))
+                        DataArray(s, 8) = v
+                        DataArray(s, 9) = StochasticOscillator.GetSlowStochastic(CInt(index + emax))
+                        If StochasticOscillator.GetFastStochastic(CInt(index + emax)) = 1.79E+308 Then
+                            t = j
                             Exit Select
 
                         End If
 
 
                     Case 4
-                        DataArray(s, 6) = [v]
-                        DataArray(s, 7) = RsiModule.GetRsiAt(CInt([index] + [emax]))
-                        If RsiModule.GetRsiAt(CInt([index] + [emax])) = 1.79E+308 Then
-                            [t] = [j]
+                        DataArray(s, 6) = v
+                        DataArray(s, 7) = RsiModule.GetRsiAt(CInt(index + emax))
+                        If RsiModule.GetRsiAt(CInt(index + emax)) = 1.79E+308 Then
+                            t = j
                             Exit Select
 
                         End If
 
                     Case 5
-                        DataArray(s, 6) = [v]
-                        DataArray(s, 7) = AroonCalculator.GetAroonOscillator(CInt([index] + [emax]))
-                        If AroonCalculator.GetAroonOscillator(CInt([index] + [emax])) = 1.79E+308 Then
-                            [t] = [j]
+                        DataArray(s, 6) = v
+                        DataArray(s, 7) = AroonCalculator.GetAroonOscillator(CInt(index + emax))
+                        If AroonCalculator.GetAroonOscillator(CInt(index + emax)) = 1.79E+308 Then
+                            t = j
                             Exit Select
 
                         End If
 
                     Case 6
-                        DataArray(s, 6) = [v]
-                        DataArray(s, 7) = MacdIndicator.GetMacd(CInt([index] + [emax]))
-                        DataArray(s, 8) = [v]
-                        DataArray(s, 9) = MacdIndicator.GetSignal(CInt([index] + [emax]))
-                        If MacdIndicator.GetMacd(CInt([index] + [emax])) = 1.79E+308 Then
-                            [t] = [j]
+                        DataArray(s, 6) = v
+                        DataArray(s, 7) = MacdIndicator.GetMacd(CInt(index + emax))
+                        DataArray(s, 8) = v
+                        DataArray(s, 9) = MacdIndicator.GetSignal(CInt(index + emax))
+                        If MacdIndicator.GetMacd(CInt(index + emax)) = 1.79E+308 Then
+                            t = j
                             Exit Select
 
                         End If
 
                     Case 7
-                        DataArray(s, 6) = [v]
-                        DataArray(s, 7) = MfiIndicator.GetMoneyFlow(CInt([index] + [emax]))
-                        If MfiIndicator.GetMoneyFlow(CInt([index] + [emax])) = 1.79E+308 Then
-                            [t] = [j]
+                        DataArray(s, 6) = v
+                        DataArray(s, 7) = MfiIndicator.GetMoneyFlow(CInt(index + emax))
+                        If MfiIndicator.GetMoneyFlow(CInt(index + emax)) = 1.79E+308 Then
+                            t = j
                             Exit Select
 
                         End If
 
 
                     Case 8
-                        DataArray(s, 6) = [v]
-                        DataArray(s, 7) = RateOfChangeModule.GetRocAt(CInt([index] + [emax]))
-                        If RateOfChangeModule.GetRocAt(CInt([index] + [emax])) = 1.79E+308 Then
-                            [t] = [j]
+                        DataArray(s, 6) = v
+                        DataArray(s, 7) = RateOfChangeModule.GetRocAt(CInt(index + emax))
+                        If RateOfChangeModule.GetRocAt(CInt(index + emax)) = 1.79E+308 Then
+                            t = j
                             Exit Select
 
                         End If
 
                     Case 9
-                        DataArray(s, 6) = [v]
-                        DataArray(s, 7) = ChaikinMoneyFlowCalculator.GetChaikinMoneyFlow(CInt([index] + [emax]))
-                        If ChaikinMoneyFlowCalculator.GetChaikinMoneyFlow(CInt([index] + [emax])) = 1.79E+308 Then
-                            [t] = [j]
+                        DataArray(s, 6) = v
+                        DataArray(s, 7) = ChaikinMoneyFlowCalculator.GetChaikinMoneyFlow(CInt(index + emax))
+                        If ChaikinMoneyFlowCalculator.GetChaikinMoneyFlow(CInt(index + emax)) = 1.79E+308 Then
+                            t = j
                             Exit Select
 
                         End If
@@ -305,43 +305,43 @@ Partial Public Class ChartForm
                 index += 1
             Next
 
-            Dim [lastDate] As DateTime = PriceHistory.GetDate(CInt(PriceHistory.GetCount() - 1))
-            Dim [prevDate] As DateTime = PriceHistory.GetDate(CInt(PriceHistory.GetCount() - 2))
+            Dim lastDate As DateTime = PriceHistory.GetDate(CInt(PriceHistory.GetCount() - 1))
+            Dim prevDate As DateTime = PriceHistory.GetDate(CInt(PriceHistory.GetCount() - 2))
 
-            If (([lastDate].ToOADate - [prevDate].ToOADate) > 7) Then
-                [t] = [j]
+            If ((lastDate.ToOADate - prevDate.ToOADate) > 7) Then
+                t = j
             End If
 
-            Dim [currentfontsize] As Double
-            Dim [Lfontsz] As Integer
-            [currentfontsize] = 14
-            [Lfontsz] = Int([currentfontsize] * (Me.Width / Screen.PrimaryScreen.Bounds.Width))
+            Dim currentfontsize As Double
+            Dim Lfontsz As Integer
+            currentfontsize = 14
+            Lfontsz = Int(currentfontsize * (Me.Width / Screen.PrimaryScreen.Bounds.Width))
 
-            Dim [LabelFont] As Font = New Font(("Segoe UI"), ([Lfontsz]), (FontStyle.Bold))
+            Dim LabelFont As Font = New Font("Segoe UI", Lfontsz, FontStyle.Bold)
 
             'Check if labels are 'on' as condition
-            If [t] > 0 Then
+            If t > 0 Then
 
                 Label3.Top = CInt(XyChartNETCtl.Top + (XyChartNETCtl.Height * 0.75))
-                Label3.Text = ("")
-                Label3.Font = [LabelFont]
+                Label3.Text = ""
+                Label3.Font = LabelFont
                 Label3.Visible = True
                 Label3.BringToFront()
 
             End If
 
-            [nplot] = [j]
+            nplot = j
 
             XyChartNETCtl.ChartData = DataArray
             XyChartNETCtl.Refresh()
 
-            Dim [LinkFont] As Font = New Font(("Segoe UI"), (8), (FontStyle.Bold))
+            Dim LinkFont As Font = New Font("Segoe UI", 8, FontStyle.Bold)
 
             Me.LinkLabel1.Visible = True
             Me.LinkLabel2.Visible = True
             Me.LinkLabel3.Visible = True
-            Me.LinkLabel1.Font = [LinkFont]
-            LinkLabel1.Text = ("")
+            Me.LinkLabel1.Font = LinkFont
+            LinkLabel1.Text = ""
             LinkLabel1.BringToFront()
             LinkLabel2.BringToFront()
             LinkLabel3.BringToFront()
@@ -351,7 +351,7 @@ Partial Public Class ChartForm
             XyChartNETCtl.Focus()
 
 
-        Catch [ex] As Exception
+        Catch ex As Exception
 
 
             Me.LinkLabel1.Visible = False

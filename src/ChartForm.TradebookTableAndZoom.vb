@@ -37,20 +37,20 @@ Partial Public Class ChartForm
                 Dim nn1 As String
                 Dim nn2 As String()
 
-                nn1 = TI(("maximum")).InnerText
+                nn1 = TI("maximum").InnerText
                 nn2 = nn1.Split("/"c)
                 maxopen = (nn2(2) & "," & nn2(0) & "," & nn2(1))
 
 
-                nn1 = TI(("minimum")).InnerText
+                nn1 = TI("minimum").InnerText
                 nn2 = nn1.Split("/"c)
                 minopen = (nn2(2) & "," & nn2(0) & "," & nn2(1))
 
                 delta = minopen.ToOADate - maxopen.ToOADate + 1
                 open = TI("open").InnerText
                 close = TI("close").InnerText
-                ma = TI(("max")).InnerText
-                mi = TI(("min")).InnerText
+                ma = TI("max").InnerText
+                mi = TI("min").InnerText
 
                 pct = Math.Round(((close - open) / open) * 100, 1)
                 gain = Math.Round((close - open) * ma, 0)
@@ -58,7 +58,7 @@ Partial Public Class ChartForm
                 money += (open * mi)
 
 
-                v.Add(New SoldPosition(TI(("TICKER")).InnerText, TI(("NAME")).InnerText, TI(("cl2")).InnerText, CStr(open), CStr(mi), TI(("cl1")).InnerText,
+                v.Add(New SoldPosition(TI("TICKER").InnerText, TI("NAME").InnerText, TI("cl2").InnerText, CStr(open), CStr(mi), TI("cl1").InnerText,
                       CStr(close), CStr(ma), CStr(delta), CStr(pct & "$"), CStr(gain)))
                 n = n + 1
             Next

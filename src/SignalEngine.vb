@@ -377,8 +377,8 @@ Module SignalEngine
     End Function
 
     Function WriteLog(ByVal filetype As String, ByVal item As String)
-        Dim strpath As String = ("")
-        Dim filepath As String = ("")
+        Dim strpath As String = ""
+        Dim filepath As String = ""
         Select Case PriceDataLoader.GetVolumeStatus()
             Case 1
                 Dim sw As New StreamWriter(strpath, True)
