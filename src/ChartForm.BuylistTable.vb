@@ -5,17 +5,16 @@ Partial Public Class ChartForm
     Private Sub LoadBuylistTable(ByVal sender As Object, ByVal e As System.EventArgs)
 
         Dim dayCount
-        Dim b As New List(Of WatchlistEntry)
-        Dim tm As New Collections.ArrayList
-        Dim par As New Collections.ArrayList
-        Dim mon As New Collections.ArrayList
-        Dim row As New Collections.ArrayList
-        Dim cssa As Integer = 0
+        Dim gridRows As New List(Of WatchlistEntry)
+        Dim symbols As New Collections.ArrayList
+        Dim names As New Collections.ArrayList
+        Dim dates As New Collections.ArrayList
+        Dim prices As New Collections.ArrayList
 
-        tm.Clear()
-        par.Clear()
-        mon.Clear()
-        row.Clear()
+        symbols.Clear()
+        names.Clear()
+        dates.Clear()
+        prices.Clear()
 
         Try
             Timer1.Enabled = False
@@ -28,14 +27,14 @@ Partial Public Class ChartForm
             Dim xnList2 As XmlNodeList = _xmlDoc.GetElementsByTagName(My.Settings.kjgrid)
             Dim xe2 As XmlNode
             For Each xe2 In xnList2
-                tm.Add(xe2.Item(My.Settings.gridsymbol).InnerText)
-                par.Add(xe2.Item(My.Settings.gridsdate).InnerText)
-                mon.Add(xe2.Item(My.Settings.gridedate).InnerText)
-                row.Add(xe2.Item(My.Settings.gridstatus).InnerText)
+                symbols.Add(xe2.Item(My.Settings.gridsymbol).InnerText)
+                names.Add(xe2.Item(My.Settings.gridsdate).InnerText)
+                dates.Add(xe2.Item(My.Settings.gridedate).InnerText)
+                prices.Add(xe2.Item(My.Settings.gridstatus).InnerText)
             Next
             news = 0
 
-            If tm.Count = 0 Then
+            If symbols.Count = 0 Then
 
                 XyChartNETCtl.BringToFront()
                 DataGridView1.BringToFront()
@@ -44,15 +43,15 @@ Partial Public Class ChartForm
                 ToolStripProgressBar2.Visible = False
 
                 DataGridView1.AutoSizeColumnsMode = DataGridViewAutoSizeColumnsMode.Fill
-                Dim nu = Int(Screen.PrimaryScreen.Bounds.Height / 22)
-                Dim i3 As Integer = 0
+                Dim emptyRows = Int(Screen.PrimaryScreen.Bounds.Height / 22)
+                Dim emptyRow As Integer = 0
 
-                While i3 < nu + 1
-                    b.Add(New WatchlistEntry("!", "!", "!", "!", "!", "!", "!", "!", "!", "!", ""))
-                    i3 += 1
+                While emptyRow < emptyRows + 1
+                    gridRows.Add(New WatchlistEntry("!", "!", "!", "!", "!", "!", "!", "!", "!", "!", ""))
+                    emptyRow += 1
                 End While
 
-                DataGridView1.DataSource = b
+                DataGridView1.DataSource = gridRows
 
                 filename = ""
                 DataGridView1.CurrentCell.Selected = False
@@ -87,76 +86,76 @@ Partial Public Class ChartForm
             XyChartNETCtl.BringToFront()
             DataGridView1.BringToFront()
 
-            Dim pr As Integer = 0
+            Dim loaded As Integer = 0
 
             _xmlDoc.Load(My.Settings.gridfile)
             Dim xnList21 As XmlNodeList = _xmlDoc.GetElementsByTagName(My.Settings.kjgrid)
             Dim xe21 As XmlNode
             For Each xe21 In xnList21
-                ToolStripProgressBar2.Value = (pr / tm.Count) * 100
-                Dim scode = xe21.Item(My.Settings.gridsymbol).InnerText
-                Dim spar = xe21.Item(My.Settings.gridsdate).InnerText
-                Dim gtn As String = xe21.Item(My.Settings.gridedate).InnerText
-                Dim tnw As String() = gtn.Split("/")
-                Dim d As Date
+                ToolStripProgressBar2.Value = (loaded / symbols.Count) * 100
+                Dim symbol = xe21.Item(My.Settings.gridsymbol).InnerText
+                Dim stockName = xe21.Item(My.Settings.gridsdate).InnerText
+                Dim dateText As String = xe21.Item(My.Settings.gridedate).InnerText
+                Dim dateParts As String() = dateText.Split("/")
+                Dim listingDate As Date
 
                 Try
-                    d = CDate(tnw(2) & "," & tnw(0) & "," & tnw(1))
+                    listingDate = CDate(dateParts(2) & "," & dateParts(0) & "," & dateParts(1))
                 Catch ex As Exception
-                    d = CDate(Date.Today.Year & "," & Date.Today.Month & "," & Date.Today.Day)
+                    listingDate = CDate(Date.Today.Year & "," & Date.Today.Month & "," & Date.Today.Day)
                 End Try
 
 
-                Dim smh = xe21.Item(My.Settings.gridstatus).InnerText
-                Dim ouy = PriceHistory.LoadRecentBars(scode, 10)
-                Dim bib
-                If ouy = 200 Then
+                Dim listingPrice = xe21.Item(My.Settings.gridstatus).InnerText
+                Dim status = PriceHistory.LoadRecentBars(symbol, 10)
+                Dim totalChange
+                If status = 200 Then
 
-                    Dim bov = PriceHistory.GetCount() - 1
+                    Dim lastIndex = PriceHistory.GetCount() - 1
 
-                    Dim send As Date = CDate(PriceHistory.GetDate(bov))
+                    Dim lastDate As Date = CDate(PriceHistory.GetDate(lastIndex))
                     Try
-                        dayCount = send.ToOADate - d.ToOADate + 1
+                        dayCount = lastDate.ToOADate - listingDate.ToOADate + 1
                     Catch ex As Exception
                         dayCount = 0
                     End Try
 
-                    Dim lastClose = PriceHistory.GetClose(bov)
+                    Dim lastClose = PriceHistory.GetClose(lastIndex)
                     Dim prevOpen = PriceHistory.GetPreviousOpen()
-                    Dim high = PriceHistory.GetHigh(bov)
-                    Dim low = PriceHistory.GetLow(bov)
+                    Dim high = PriceHistory.GetHigh(lastIndex)
+                    Dim low = PriceHistory.GetLow(lastIndex)
                     Dim pchange = PriceHistory.GetPercentChange()
 
                     If dayCount = 1 Then
-                        bib = Math.Round(((lastClose - prevOpen) / prevOpen), 3) * 100
+                        totalChange = Math.Round(((lastClose - prevOpen) / prevOpen), 3) * 100
                     Else
-                        bib = Math.Round(((lastClose - smh) / smh), 3) * 100
+                        totalChange = Math.Round(((lastClose - listingPrice) / listingPrice), 3) * 100
                     End If
 
-                    b.Add(New WatchlistEntry(CStr(scode), CStr(spar), CStr(d), CStr(smh), CStr(dayCount), CStr(prevOpen), CStr(lastClose), CStr(high), CStr(low), CStr(pchange), CStr(bib & "$")))
+                    gridRows.Add(New WatchlistEntry(CStr(symbol), CStr(stockName), CStr(listingDate), CStr(listingPrice), CStr(dayCount), CStr(prevOpen), CStr(lastClose), CStr(high), CStr(low), CStr(pchange), CStr(totalChange & "$")))
                 Else
-                    b.Add(New WatchlistEntry(CStr(scode), CStr(spar), CStr(d), CStr(smh), My.Settings.soudo, My.Settings.soudo, My.Settings.soudo, My.Settings.soudo, My.Settings.soudo, My.Settings.maxnum, My.Settings.maxnum))
+                    gridRows.Add(New WatchlistEntry(CStr(symbol), CStr(stockName), CStr(listingDate), CStr(listingPrice), My.Settings.soudo, My.Settings.soudo, My.Settings.soudo, My.Settings.soudo, My.Settings.soudo, My.Settings.maxnum, My.Settings.maxnum))
                 End If
 
-                pr += 1
+                loaded += 1
             Next
 
             DataGridView1.AutoSizeColumnsMode = DataGridViewAutoSizeColumnsMode.Fill
 
-            Dim iscr
-            If (pr * 22) <= Screen.PrimaryScreen.Bounds.Height Then
-                iscr = Int(((Screen.PrimaryScreen.Bounds.Height - (pr * 22)) / 22))
+            Dim blankRows
+            If (loaded * 22) <= Screen.PrimaryScreen.Bounds.Height Then
+                blankRows = Int(((Screen.PrimaryScreen.Bounds.Height - (loaded * 22)) / 22))
             Else
-                iscr = 15
+                blankRows = 15
             End If
 
             Dim i As Integer = 0
-            While i < iscr + 1
-                b.Add(New WatchlistEntry("!", "!", "!", "!", "!", "!", "!", "!", "!", "!", ""))
+            While i < blankRows + 1
+                gridRows.Add(New WatchlistEntry("!", "!", "!", "!", "!", "!", "!", "!", "!", "!", ""))
                 i += 1
             End While
 
-            DataGridView1.DataSource = b
+            DataGridView1.DataSource = gridRows
 
             DataGridView1.Columns(0).ReadOnly = True
             DataGridView1.Columns(1).ReadOnly = True
@@ -175,41 +174,41 @@ Partial Public Class ChartForm
             DataGridView1.Columns(10).DisplayIndex = 10
 
 
-            Dim yjk As Integer = 0
+            Dim rowIndex As Integer = 0
 
-            While yjk < pr
-                Dim tyu As String = DataGridView1.Rows(yjk).Cells(10).Value
+            While rowIndex < loaded
+                Dim totalChangeText As String = DataGridView1.Rows(rowIndex).Cells(10).Value
                 Try
-                    If CStr(DataGridView1.Rows(yjk).Cells(4).Value) = "1" Then
-                        DataGridView1.Rows(yjk).DefaultCellStyle.BackColor = Color.FromArgb(230, 255, 230)
-                    ElseIf CDbl(tyu.Replace("$", "")) < 0 Then
-                        DataGridView1.Rows(yjk).DefaultCellStyle.BackColor = Color.FromArgb(255, 215, 215)
-                    ElseIf CDbl(tyu.Replace("$", "")) > 0 Then
-                        DataGridView1.Rows(yjk).DefaultCellStyle.BackColor = Color.FromArgb(230, 255, 230)
-                    ElseIf CDbl(tyu.Replace("$", "")) = 0 Then
-                        DataGridView1.Rows(yjk).DefaultCellStyle.BackColor = Color.FromArgb(255, 255, 225)
+                    If CStr(DataGridView1.Rows(rowIndex).Cells(4).Value) = "1" Then
+                        DataGridView1.Rows(rowIndex).DefaultCellStyle.BackColor = Color.FromArgb(230, 255, 230)
+                    ElseIf CDbl(totalChangeText.Replace("$", "")) < 0 Then
+                        DataGridView1.Rows(rowIndex).DefaultCellStyle.BackColor = Color.FromArgb(255, 215, 215)
+                    ElseIf CDbl(totalChangeText.Replace("$", "")) > 0 Then
+                        DataGridView1.Rows(rowIndex).DefaultCellStyle.BackColor = Color.FromArgb(230, 255, 230)
+                    ElseIf CDbl(totalChangeText.Replace("$", "")) = 0 Then
+                        DataGridView1.Rows(rowIndex).DefaultCellStyle.BackColor = Color.FromArgb(255, 255, 225)
                     End If
                 Catch ex As Exception
 
                 End Try
 
-                yjk += 1
+                rowIndex += 1
             End While
 
-            Dim iik As Integer = 0
-            While iik < pr
-                Dim tyh As String = DataGridView1.Rows(iik).Cells(9).Value
+            Dim changeRowIndex As Integer = 0
+            While changeRowIndex < loaded
+                Dim latestChangeText As String = DataGridView1.Rows(changeRowIndex).Cells(9).Value
                 Try
-                    If CDbl(tyh.Replace("$", "")) >= 0 Then
-                        DataGridView1.Rows(iik).Cells(9).Style.BackColor = Color.LightBlue
-                    ElseIf CDbl(tyh.Replace("$", "")) < 0 Then
-                        DataGridView1.Rows(iik).Cells(9).Style.BackColor = Color.FromArgb(255, 215, 215)
+                    If CDbl(latestChangeText.Replace("$", "")) >= 0 Then
+                        DataGridView1.Rows(changeRowIndex).Cells(9).Style.BackColor = Color.LightBlue
+                    ElseIf CDbl(latestChangeText.Replace("$", "")) < 0 Then
+                        DataGridView1.Rows(changeRowIndex).Cells(9).Style.BackColor = Color.FromArgb(255, 215, 215)
                     End If
                 Catch ex As Exception
 
                 End Try
 
-                iik += 1
+                changeRowIndex += 1
             End While
 
             filename = ""
