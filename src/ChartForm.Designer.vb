@@ -196,8 +196,8 @@ Partial Public Class ChartForm
         AddHandler ComboBox1.SelectedIndexChanged, AddressOf OnSymbolSelected
         AddHandler ToolStripTextBox1.KeyDown, AddressOf OnSearchKeyDown
         AddHandler ToolStripTextBox1.Click, AddressOf ClearSearchBox
-        AddHandler Search.Click, AddressOf LoadExchangeFile
-        AddHandler ToolStripButton22.Click, AddressOf LoadExchangeFile
+        AddHandler Search.Click, AddressOf FindInExchangeFile
+        AddHandler ToolStripButton22.Click, AddressOf FindInExchangeFile
         AddHandler BackgroundWorker1.DoWork, AddressOf OnScanDoWork
         AddHandler BackgroundWorker1.ProgressChanged, AddressOf OnScanProgressChanged
         AddHandler Timer1.Tick, AddressOf HandleChartTick

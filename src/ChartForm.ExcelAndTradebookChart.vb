@@ -6,7 +6,7 @@ Partial Public Class ChartForm
 
     Private Sub ExportGridToExcel(ByVal sender As System.Object, ByVal e As System.EventArgs)
         Try
-            Dim imeas As Integer
+            Dim columnIndex As Integer
 
             If DataGridView1.Rows.Count > 0 Then
                 DataGridView1.Enabled = False
@@ -22,9 +22,9 @@ Partial Public Class ChartForm
                     objBook = .Workbooks.Add
                     sheet = objBook.Worksheets(1)
 
-                    For imeas = 0 To DataGridView1.Columns.Count - 1
-                        sheet.Cells(1, imeas + 1).Value = DataGridView1.Columns(imeas).HeaderText
-                        sheet.Cells(1, imeas + 1).Font.Bold = True
+                    For columnIndex = 0 To DataGridView1.Columns.Count - 1
+                        sheet.Cells(1, columnIndex + 1).Value = DataGridView1.Columns(columnIndex).HeaderText
+                        sheet.Cells(1, columnIndex + 1).Font.Bold = True
                     Next
                     For ix = 0 To DataGridView1.Rows.Count - 1
                         For jx = 0 To DataGridView1.Columns.Count - 1
@@ -51,7 +51,7 @@ Partial Public Class ChartForm
 
     Private Sub BuildTradebookChart(ByVal sender As System.Object, ByVal e As System.EventArgs)
         Try
-            Dim iw As Integer = 2
+            Dim samplesPerProfile As Integer = 2
 
             If tbook.Count = 0 Then
                 MsgBox("")
@@ -92,7 +92,7 @@ Partial Public Class ChartForm
 
                 Dim sampleIdx As Integer = 0
                 Do While sampleIdx < tbook.Count
-                    .Profile(sampleIdx).NumSamples = iw            'iw number of samples per profile
+                    .Profile(sampleIdx).NumSamples = samplesPerProfile
                     sampleIdx += 1
                 Loop
 
@@ -109,69 +109,69 @@ Partial Public Class ChartForm
                 Loop
 
                 Dim lastx As Integer = 0
-                Dim lsct17 As New Random()
+                Dim random As New Random()
                 Dim computercolors As Object() = {"Red", "Green", "Blue", "Yellow", "Black", "Brown", "Pink", "Cyan", "Gold", "DeepPink", "Lavender", "SeaGreen", "SkyBlue", "Tan", "Azure", "DarkKhaki", "BlueViolet", "Crimson", "LightGreen", "Coral", "DarkMagenta", "DarkOrange", "DarkOrchid", "DarkRed", "DarkSlateBlue", "DarkSlateGray", "DarkTurquoise", "DarkViolet"}
                 Do While lastx < tbook.Count
                     If lastx < 27 Then
                         .Profile(lastx).LineColor = System.Drawing.Color.FromName(computercolors(lastx))
                     Else
-                        .Profile(lastx).LineColor = System.Drawing.Color.FromArgb(255, lsct17.Next(0, 255), lsct17.Next(0, 255), lsct17.Next(0, 255))
+                        .Profile(lastx).LineColor = System.Drawing.Color.FromArgb(255, random.Next(0, 255), random.Next(0, 255), random.Next(0, 255))
                     End If
                     lastx += 1
                 Loop
 
-                ReDim DataArray(.Profile(0).NumSamples - 0, (2 * .NumProfiles) - 1 - 0)
+                ReDim DataArray(.Profile(0).NumSamples, (2 * .NumProfiles) - 1)
 
             End With
 
-            Dim timelist As New ArrayList
-            Dim todaylist As New ArrayList
+            Dim daysHeldList As New ArrayList
+            Dim percentChangeList As New ArrayList
 
             _xmlDoc.Load("stock-x.xml")
 
-            Dim lkj As XmlNodeList = _xmlDoc.GetElementsByTagName("")
-            For Each listNode As XmlNode In lkj
+            Dim tradeNodes As XmlNodeList = _xmlDoc.GetElementsByTagName("")
+            For Each listNode As XmlNode In tradeNodes
 
-                Dim dat1() As String = listNode.Item("").InnerText.Split("/")
-                Dim dat0 As Date = dat1(2) + "," + dat1(0) + "," + dat1(1)
+                Dim openDateParts() As String = listNode.Item("").InnerText.Split("/")
+                Dim openDate As Date = openDateParts(2) + "," + openDateParts(0) + "," + openDateParts(1)
 
-                Dim dat3() As String = listNode.Item("").InnerText.Split("/")
-                Dim dat2 As Date = dat3(2) + "," + dat3(0) + "," + dat3(1)
+                Dim closeDateParts() As String = listNode.Item("").InnerText.Split("/")
+                Dim closeDate As Date = closeDateParts(2) + "," + closeDateParts(0) + "," + closeDateParts(1)
 
-                Dim time As Object = dat2.ToOADate() - dat0.ToOADate() + 1
+                Dim daysHeld As Object = closeDate.ToOADate() - openDate.ToOADate() + 1
 
                 Dim open As Object = listNode.Item("").InnerText
                 Dim cur As Object = listNode.Item("").InnerText
 
-                Dim today As Object = Math.Round(((cur - open) / open) * 100, 1)
+                Dim percentChange As Object = Math.Round(((cur - open) / open) * 100, 1)
 
-                timelist.Add(time)
-                todaylist.Add(today)
+                daysHeldList.Add(daysHeld)
+                percentChangeList.Add(percentChange)
             Next
 
-            Dim mns As Integer = 0
-            Dim jup As Integer = 0
-            Do While mns < tbook.Count
-                DataArray(0, jup) = 0
-                DataArray(0, jup + 1) = 0
-                jup += 2
-                mns += 1
+            Dim startProfile As Integer = 0
+            Dim startColumn As Integer = 0
+            Do While startProfile < tbook.Count
+                DataArray(0, startColumn) = 0
+                DataArray(0, startColumn + 1) = 0
+                startColumn += 2
+                startProfile += 1
             Loop
 
-            Dim mx As Integer = 0
-            Dim vx As Integer = 0
-            Do While mx < tbook.Count
-                If timelist(mx) < 0 Or todaylist(mx) > 200 Then
-                    DataArray(1, vx) = 0
-                    DataArray(1, vx + 1) = 0
+            Dim endProfile As Integer = 0
+            Dim endColumn As Integer = 0
+            Do While endProfile < tbook.Count
+                If daysHeldList(endProfile) < 0 Or percentChangeList(endProfile) > 200 Then
+                    DataArray(1, endColumn) = 0
+                    DataArray(1, endColumn + 1) = 0
 
                 Else
-                    DataArray(1, vx) = timelist(mx)
-                    DataArray(1, vx + 1) = todaylist(mx)
+                    DataArray(1, endColumn) = daysHeldList(endProfile)
+                    DataArray(1, endColumn + 1) = percentChangeList(endProfile)
                 End If
 
-                vx += 2
-                mx += 1
+                endColumn += 2
+                endProfile += 1
             Loop
 
             ListBox1.ClearSelected()

@@ -4,26 +4,22 @@ Partial Public Class ChartForm
     Inherits System.Windows.Forms.Form
 
     Private Sub PlotInstrumentsChart(ByVal sender As System.Object, ByVal e As System.EventArgs)
-        Dim SecInt As Integer
-        Dim k As Integer = 0
-        Dim CaseTimeXMLTmp As Date = DateTime.Today, ListBox1Test As New ArrayList, DA1TT As New ArrayList, DA1TT2 As New ArrayList, CmbSbj As New ArrayList
-        DA1TT.Clear()
-        DA1TT2.Clear()
-        ListBox1Test.Clear()
-        CmbSbj.Clear()
-        Dim xnuminst As Integer = 0
+        Dim samplesPerProfile As Integer
+        Dim found As Integer = 0
+        Dim listingDate As Date = DateTime.Today, instrumentNames As New ArrayList
+        instrumentNames.Clear()
 
-        SecInt = 2 'num of rows
+        samplesPerProfile = 2
         Try
             _xmlDoc.Load("LicAndSettings.xml")
-            Dim nodeListxTest As XmlNodeList = _xmlDoc.GetElementsByTagName("INSTR")
-            Dim nodexTest As XmlNode
+            Dim nameNodes As XmlNodeList = _xmlDoc.GetElementsByTagName("INSTR")
+            Dim nameNode As XmlNode
 
-            For Each nodexTest In nodeListxTest
-                ListBox1Test.Add(nodexTest("NAME").InnerText)
-                k = 1
+            For Each nameNode In nameNodes
+                instrumentNames.Add(nameNode("NAME").InnerText)
+                found = 1
             Next
-            If k = 0 Then
+            If found = 0 Then
                 MsgBox("There are no instruments to export data from.", MsgBoxStyle.Information)
                 Exit Sub
             End If
@@ -44,9 +40,9 @@ Partial Public Class ChartForm
                 End If
 
             End With
-            Dim ss As Integer
+            Dim profileIndex As Integer
             With XyChartNETCtl
-                .NumProfiles = ListBox1Test.Count
+                .NumProfiles = instrumentNames.Count
                 .NumXScales = 1
                 .NumYScales = 1
                 .YStacking = False
@@ -59,32 +55,32 @@ Partial Public Class ChartForm
                 .YAxis(0).Scale.ScaleMode = XYChartNet.XYChartNETCtl.ScaleModes.Automatic
                 .YAxis(0).Scale.LabelVertical = "" & ArrayList1.Item(7)
 
-                For ss = 0 To ListBox1Test.Count - 1 Step 1
-                    .Profile(ss).NumSamples = SecInt
+                For profileIndex = 0 To instrumentNames.Count - 1 Step 1
+                    .Profile(profileIndex).NumSamples = samplesPerProfile
                 Next
 
-                For ss = 0 To ListBox1Test.Count - 1 Step 1
-                    .Profile(ss).Label = ListBox1Test.Item(ss)
+                For profileIndex = 0 To instrumentNames.Count - 1 Step 1
+                    .Profile(profileIndex).Label = instrumentNames.Item(profileIndex)
                 Next
 
-                For ss = 0 To ListBox1Test.Count - 1 Step 1
-                    .Profile(ss).LineWidth = XYChartNet.XYChartNETCtl.WidthOptions.Thin3
+                For profileIndex = 0 To instrumentNames.Count - 1 Step 1
+                    .Profile(profileIndex).LineWidth = XYChartNet.XYChartNETCtl.WidthOptions.Thin3
                 Next
 
                 Dim i = 0
-                Dim RandomClass As New Random
+                Dim random As New Random
                 Dim LineColors() As Object = {"red", "purple", "brown", "black", "skyblue", "lightgreen", "mediumvioletred", "orangered", "yellow", "plum", "green", "sienna", "gold", "beige", "magenta", "olive", "ForestGreen", "SlateBlue", "steelblue", "ivory", "bisque", "khaki", "coral", "lavender", "crimson", "maroon", "goldenrod"}
 
-                For i = 0 To ListBox1Test.Count - 1 Step 1
+                For i = 0 To instrumentNames.Count - 1 Step 1
                     If i < 27 Then
                         .Profile(i).LineColor = Color.FromName(LineColors(i))
                     Else
-                        .Profile(i).LineColor = Color.FromArgb(255, RandomClass.Next(0, 255), RandomClass.Next(0, 255), RandomClass.Next(0, 255))
+                        .Profile(i).LineColor = Color.FromArgb(255, random.Next(0, 255), random.Next(0, 255), random.Next(0, 255))
                     End If
                 Next i
 
                 Erase DataArray
-                ReDim DataArray(0 To .Profile(0).NumSamples - 0, 0 To 2 * .NumProfiles - 1)
+                ReDim DataArray(0 To .Profile(0).NumSamples, 0 To 2 * .NumProfiles - 1)
             End With
 
             ToolStripStatusLabel2.Text = ""
@@ -93,55 +89,55 @@ Partial Public Class ChartForm
             ToolStripProgressBar2.Value = 0
             ToolStripProgressBar2.Visible = 1
 
-            Dim ik As Integer = 0, r As Integer = 0
+            Dim column As Integer = 0, loaded As Integer = 0
             _xmlDoc.Load("LicAndSettings.xml")
-            Dim nodeListTest As XmlNodeList = _xmlDoc.GetElementsByTagName("INSTR")
-            Dim nodeTest As XmlNode
-            Dim IA1, BA, ctrl, ccol, ctrt, BB
-            For Each nodeTest In nodeListTest
+            Dim instrumentNodes As XmlNodeList = _xmlDoc.GetElementsByTagName("INSTR")
+            Dim instrument As XmlNode
+            Dim daysHeld, BA, ctrl, listingPrice, listingDateText, barCount
+            For Each instrument In instrumentNodes
 
-                ToolStripProgressBar2.Value = (r / ListBox1Test.Count) * 100
-                BA = nodeTest("PAR").InnerText
-                ctrt = nodeTest("CMENT").InnerText
-                ctrl = nodeTest("PNAM").InnerText
-                ccol = nodeTest("COL").InnerText
-                Dim sr As String() = ctrt.Split("/")
+                ToolStripProgressBar2.Value = (loaded / instrumentNames.Count) * 100
+                BA = instrument("PAR").InnerText
+                listingDateText = instrument("CMENT").InnerText
+                ctrl = instrument("PNAM").InnerText
+                listingPrice = instrument("COL").InnerText
+                Dim dateParts As String() = listingDateText.Split("/")
                 Try
-                    CaseTimeXMLTmp = CDate(sr(2) & "," & sr(0) & "," & sr(1))
+                    listingDate = CDate(dateParts(2) & "," & dateParts(0) & "," & dateParts(1))
                 Catch ex As Exception
-                    CaseTimeXMLTmp = CDate(Date.Today.Year & "," & Date.Today.Month & "," & Date.Today.Day)
+                    listingDate = CDate(Date.Today.Year & "," & Date.Today.Month & "," & Date.Today.Day)
                 End Try
-                IA1 = nodeTest("UNI").InnerText
+                daysHeld = instrument("UNI").InnerText
 
-                DataArray(0, ik) = 0
-                DataArray(0, ik + 1) = 0
+                DataArray(0, column) = 0
+                DataArray(0, column + 1) = 0
                 Select Case PriceHistory.LoadRecentBars(BA, 10)
                     Case 200
-                        BB = PriceHistory.GetCount()
+                        barCount = PriceHistory.GetCount()
                         Try
-                            IA1 = Math.Abs((CDate(PriceHistory.GetDate(BB - 1))).ToOADate - CaseTimeXMLTmp.ToOADate) + 1
-                            Dim CB1 = PriceHistory.GetClose(BB - 1)
+                            daysHeld = Math.Abs((CDate(PriceHistory.GetDate(barCount - 1))).ToOADate - listingDate.ToOADate) + 1
+                            Dim lastClose = PriceHistory.GetClose(barCount - 1)
                             BA = PriceHistory.GetPreviousOpen()
-                            Dim CA1
-                            If IA1 = 1 Then
-                                CA1 = Math.Round(((CB1 - BA) / BA), 3) * 100
+                            Dim percentChange
+                            If daysHeld = 1 Then
+                                percentChange = Math.Round(((lastClose - BA) / BA), 3) * 100
                             Else
-                                CA1 = Math.Round(((CB1 - ccol) / ccol), 3) * 100
+                                percentChange = Math.Round(((lastClose - listingPrice) / listingPrice), 3) * 100
                             End If
-                            DataArray(1, ik) = IA1
-                            DataArray(1, ik + 1) = CA1
+                            DataArray(1, column) = daysHeld
+                            DataArray(1, column + 1) = percentChange
 
                         Catch ex As Exception
-                            IA1 = 1
-                            DataArray(1, ik) = 1
-                            DataArray(1, ik + 1) = 0
+                            daysHeld = 1
+                            DataArray(1, column) = 1
+                            DataArray(1, column + 1) = 0
                         End Try
                     Case Else
-                        DataArray(1, ik) = 1
-                        DataArray(1, ik + 1) = 0
+                        DataArray(1, column) = 1
+                        DataArray(1, column + 1) = 0
                 End Select
-                ik = ik + 2
-                r = r + 1
+                column = column + 2
+                loaded = loaded + 1
             Next
             ClearListSelections()
             ContextMenuStrip1.Items(0).Enabled = False
@@ -432,30 +428,30 @@ Partial Public Class ChartForm
 
     End Function
 
-    Private Sub LoadExchangeFile(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub FindInExchangeFile(ByVal sender As System.Object, ByVal e As System.EventArgs)
 
         Dim foundIndex As Object = Nothing
-        Dim lineyyy As String(), jk As Integer = 0, kj As Integer = 0
+        Dim fields As String(), lineIndex As Integer = 0, found As Integer = 0
 
         Try
 
             FileOpen(1, exchange, OpenMode.Input)
             Do Until EOF(1) = True
 
-                lineyyy = LineInput(1).Split(Chr(44))
+                fields = LineInput(1).Split(Chr(44))
 
-                If String.Equals(ToolStripTextBox1.Text, lineyyy(1)) = True Then
-                    foundIndex = jk
-                    kj = 1
+                If String.Equals(ToolStripTextBox1.Text, fields(1)) = True Then
+                    foundIndex = lineIndex
+                    found = 1
                     Exit Do
                 End If
 
-                jk = jk + 1
+                lineIndex = lineIndex + 1
             Loop
 
             FileClose(1)
 
-            If kj = 1 Then
+            If found = 1 Then
                 ToolStripTextBox1.Text = ""
                 ListBox1.SelectedIndex = foundIndex
             Else
@@ -481,7 +477,7 @@ Partial Public Class ChartForm
 
         If e.KeyCode = Keys.Enter Then
 
-            LoadExchangeFile(Me, e)
+            FindInExchangeFile(Me, e)
 
         End If
     End Sub

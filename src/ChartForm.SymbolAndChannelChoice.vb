@@ -21,19 +21,19 @@ Partial Public Class ChartForm
             ToolStripTextBox1.AutoCompleteCustomSource.Clear()
             Dim autoc As New AutoCompleteStringCollection
 
-            Dim linedta As String
-            Dim linearray() As String
+            Dim line As String
+            Dim fields() As String
             FileOpen(1, exchange, OpenMode.Input)
             Do Until EOF(1)
-                linedta = LineInput(1)
-                linearray = linedta.Split(",")
+                line = LineInput(1)
+                fields = line.Split(",")
 
-                If linearray(0) <> My.Resources.COUNTRY Then
+                If fields(0) <> My.Resources.COUNTRY Then
 
-                    ListBox1.Items.Add(linearray(0))
-                    stocksymbol.Add(linearray(0))
-                    stockname.Add(linearray(1))
-                    autoc.Add(linearray(1))
+                    ListBox1.Items.Add(fields(0))
+                    stocksymbol.Add(fields(0))
+                    stockname.Add(fields(1))
+                    autoc.Add(fields(1))
                 Else
                     MsgBox(My.Resources.File1 & exchange & My.Resources.File2, MsgBoxStyle.Critical)
                     End
@@ -42,8 +42,8 @@ Partial Public Class ChartForm
             ToolStripTextBox1.AutoCompleteCustomSource = autoc
             FileClose(1)
             XyChartNETCtl.Focus()
-            Dim msergarb As MsgBoxResult = MsgBox(My.Resources.Messarbref1 & selectedline & My.Resources.Messarbref2, MsgBoxStyle.YesNoCancel + MsgBoxStyle.Question)
-            If msergarb = MsgBoxResult.Yes Then
+            Dim answer As MsgBoxResult = MsgBox(My.Resources.Messarbref1 & selectedline & My.Resources.Messarbref2, MsgBoxStyle.YesNoCancel + MsgBoxStyle.Question)
+            If answer = MsgBoxResult.Yes Then
                 _xmlDoc.Load(My.Resources.s49658468)
                 Dim scripts As XmlNodeList = _xmlDoc.GetElementsByTagName(My.Resources.SCRIPT)
                 For Each nx As XmlNode In scripts
@@ -68,9 +68,9 @@ Partial Public Class ChartForm
                     Form2.Show()
                     Form2.TabControl1.SelectTab(3)
                 End If
-            ElseIf msergarb = MsgBoxResult.No Then
+            ElseIf answer = MsgBoxResult.No Then
                 Exit Sub
-            ElseIf msergarb = MsgBoxResult.Cancel Then
+            ElseIf answer = MsgBoxResult.Cancel Then
                 Exit Sub
             End If
 
@@ -82,8 +82,8 @@ Partial Public Class ChartForm
 
     Private Sub OnRowPostPaint(ByVal sender As Object, ByVal e As System.Windows.Forms.DataGridViewRowPostPaintEventArgs)
         Try
-            Dim annotationseriesdta As String = DataGridView1.Rows(e.RowIndex).Cells(2).Value
-            If annotationseriesdta <> My.Resources.COUNTRY2 Then
+            Dim cellText As String = DataGridView1.Rows(e.RowIndex).Cells(2).Value
+            If cellText <> My.Resources.COUNTRY2 Then
                 Dim g As Graphics = e.Graphics
                 Dim x As Integer = e.RowBounds.X + DataGridView1.RowHeadersWidth / 6
                 Dim y As Integer = e.RowBounds.Y + (DataGridView1.Rows(e.RowIndex).Height - 16) / 2
@@ -100,14 +100,14 @@ Partial Public Class ChartForm
             If news = 1 Then
                 WebBrowser1.Stop()
             End If
-            Dim defaultdta As String = My.Resources.s164562
+            Dim defaultChannel As String = My.Resources.s164562
             _xmlDoc.Load(My.Resources.s49658468)
             Dim elements As XmlNodeList = _xmlDoc.GetElementsByTagName(My.Resources.DEFAULT)
             For Each elem As XmlNode In elements
-                defaultdta = elem.Item(My.Resources.PARAMETER_NAME).InnerText
+                defaultChannel = elem.Item(My.Resources.PARAMETER_NAME).InnerText
             Next
-            If defaultdta <> My.Resources.s164562 Then
-                Form7.defchannel = defaultdta
+            If defaultChannel <> My.Resources.s164562 Then
+                Form7.defchannel = defaultChannel
             End If
             Form7.dbase = My.Resources.DEFAULT
             Form7.Show()
