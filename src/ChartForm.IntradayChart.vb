@@ -3,16 +3,16 @@ Imports XYChartNet
 Partial Public Class ChartForm
     Inherits Form
 
-    Public Function BuildIntradayChart(ByVal j As Integer, Optional ByVal k As Integer = 0, Optional ByVal [as] As Integer = 0, Optional ByVal by As Integer = 0) As Object
+    Public Function BuildIntradayChart(ByVal j As Integer, Optional ByVal bars As Integer = 0, Optional ByVal reuseData As Integer = 0, Optional ByVal resetBars As Integer = 0) As Object
 
         Dim hd2 As Integer = 0
         Dim n, m, d As Integer
-        Dim gnd As Integer
+        Dim unavailable As Integer
 
         n = 0
         m = 0
         d = 0
-        gnd = 0
+        unavailable = 0
         Dim results, results2, sresults As New ArrayList
         Try
             news = 0
@@ -26,20 +26,20 @@ Partial Public Class ChartForm
             results.Clear() : results2.Clear() : sresults.Clear()
 
             Dim nper As Object
-            If [as] = 0 Then
+            If reuseData = 0 Then
                 nper = PriceHistory.LoadHistory(currentsymbol)
-            ElseIf [as] = 1 Then
+            ElseIf reuseData = 1 Then
                 nper = 200
             End If
             ToolStripProgressBar2.Value = 20
             If nper = 200 Then
 
-                nodintra = k : intra = 1
+                nodintra = bars : intra = 1
 
                 Dim nper1 As Object = 5
                 Dim nper2 As Object = 10
 
-                If [as] = 0 Then
+                If reuseData = 0 Then
                     intradata.Clear()
                     EmaCalculator.Ema12Series.Clear() : EmaCalculator.BuildEmaSeries(12)
                     MovingAverageModule.smalist.Clear() : MovingAverageModule.ComputeSmaListCount(5) : MovingAverageModule.ComputeSmaListCount(10)
@@ -91,7 +91,7 @@ Partial Public Class ChartForm
                 End If
 
 
-                If by = 1 Then
+                If resetBars = 1 Then
                     If results.Count - 100 > 50 Then '* verifica la presnza di un numero suffiente (150) di elementi nell'array
                         nodintra = results.Count - 100
                     End If
@@ -464,45 +464,45 @@ Partial Public Class ChartForm
                         DataArray(n, (8)) = dt_hour
                         DataArray(n, (9)) = MovingAverageCalculator.GetEmaValue(hd2 + emax)
 
-                        If MovingAverageCalculator.GetMaValue(hd2 + emax) = 1.79E+308 Then gnd = j
+                        If MovingAverageCalculator.GetMaValue(hd2 + emax) = 1.79E+308 Then unavailable = j
                     ElseIf j = 2 Then
                         DataArray(n, (6)) = dt_hour
                         DataArray(n, (7)) = MovingAverageCalculator.GetDeviationPercent(hd2 + nd)
                         DataArray(n, (8)) = dt_hour
                         DataArray(n, (9)) = 0
-                        If MovingAverageCalculator.GetDeviationPercent(hd2 + emax) = 1.79E+308 Then gnd = j
+                        If MovingAverageCalculator.GetDeviationPercent(hd2 + emax) = 1.79E+308 Then unavailable = j
                     ElseIf j = 3 Then
                         DataArray(n, (6)) = dt_hour
                         DataArray(n, (7)) = StochasticOscillator.GetFastStochastic(hd2 + nd)
                         DataArray(n, (8)) = dt_hour
                         DataArray(n, (9)) = StochasticOscillator.GetSlowStochastic(hd2 + nd)
-                        If StochasticOscillator.GetFastStochastic(hd2 + emax) = 1.79E+308 Then gnd = j
+                        If StochasticOscillator.GetFastStochastic(hd2 + emax) = 1.79E+308 Then unavailable = j
                     ElseIf j = 4 Then
                         DataArray(n, (6)) = dt_hour
                         DataArray(n, (7)) = RsiModule.GetRsiAt(hd2 + nd)
-                        If RsiModule.GetRsiAt(hd2 + emax) = 1.79E+308 Then gnd = j
+                        If RsiModule.GetRsiAt(hd2 + emax) = 1.79E+308 Then unavailable = j
                     ElseIf j = 5 Then
                         DataArray(n, (6)) = dt_hour
                         DataArray(n, (7)) = AroonCalculator.GetAroonOscillator(hd2 + nd)
-                        If AroonCalculator.GetAroonOscillator(hd2 + emax) = 1.79E+308 Then gnd = j
+                        If AroonCalculator.GetAroonOscillator(hd2 + emax) = 1.79E+308 Then unavailable = j
                     ElseIf j = 6 Then
                         DataArray(n, (6)) = dt_hour
                         DataArray(n, (7)) = MacdIndicator.GetMacd(hd2 + nd)
                         DataArray(n, (8)) = dt_hour
                         DataArray(n, (9)) = MacdIndicator.GetSignal(hd2 + nd)
-                        If MacdIndicator.GetMacd(hd2 + emax) = 1.79E+308 Then gnd = j
+                        If MacdIndicator.GetMacd(hd2 + emax) = 1.79E+308 Then unavailable = j
                     ElseIf j = 7 Then
                         DataArray(n, (6)) = dt_hour
                         DataArray(n, (7)) = MfiIndicator.GetMoneyFlow(hd2 + nd)
-                        If MfiIndicator.GetMoneyFlow(hd2 + emax) = 1.79E+308 Then gnd = j
+                        If MfiIndicator.GetMoneyFlow(hd2 + emax) = 1.79E+308 Then unavailable = j
                     ElseIf j = 8 Then
                         DataArray(n, (6)) = dt_hour
                         DataArray(n, (7)) = RateOfChangeModule.GetRocAt(hd2 + nd)
-                        If RateOfChangeModule.GetRocAt(hd2 + emax) = 1.79E+308 Then gnd = j
+                        If RateOfChangeModule.GetRocAt(hd2 + emax) = 1.79E+308 Then unavailable = j
                     ElseIf j = 9 Then
                         DataArray(n, (6)) = dt_hour
                         DataArray(n, (7)) = ChaikinMoneyFlowCalculator.GetChaikinMoneyFlow(hd2 + nd)
-                        If ChaikinMoneyFlowCalculator.GetChaikinMoneyFlow(hd2 + emax) = 1.79E+308 Then gnd = j
+                        If ChaikinMoneyFlowCalculator.GetChaikinMoneyFlow(hd2 + emax) = 1.79E+308 Then unavailable = j
                     End If
 
                     hd2 = hd2 + 1
@@ -512,7 +512,7 @@ Partial Public Class ChartForm
                 Dim fontSize As Integer = Int(14 * (Me.Width / Screen.PrimaryScreen.Bounds.Width))
                 Dim sfont As New System.Drawing.Font("Tahoma", fontSize, FontStyle.Bold)
 
-                If gnd > 0 Then
+                If unavailable > 0 Then
                     Label3.Top = XyChartNETCtl.Top + XyChartNETCtl.Height * 0.75
                     Label3.Text = " ATTENZIONE: Numero campioni insufficiente per visualizzazione grafico profilo. Eliminare favorite e ridurre periodi medie"
                     Label3.Font = sfont

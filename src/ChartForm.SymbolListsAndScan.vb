@@ -364,14 +364,14 @@ Partial Public Class ChartForm
     Function RunBackgroundScan()
         Dim i = 0
 
-        Dim retxt
-        Dim thebuy
-        Dim symbolcount
-        Dim reccode As Integer
-        Dim rec1 As Regex
-        Dim m1 As Match
-        Dim thevarb As Integer
-        Dim thevars
+        Dim symbol
+        Dim marketStatus
+        Dim progress
+        Dim signal As Integer
+        Dim skipPattern As Regex
+        Dim skipMatch As Match
+        Dim volumeStatus As Integer
+        Dim status
 
 
 
@@ -379,44 +379,44 @@ Partial Public Class ChartForm
 
             SignalEngine.scantype = 1
 
-            For Each retxt In stocksymbol
+            For Each symbol In stocksymbol
 
                 If BackgroundWorker1.CancellationPending Then Exit For
                 Try
 
-                rec1 = New System.Text.RegularExpressions.Regex(d(48))
-                m1 = rec1.Match(retxt, 0)
+                skipPattern = New System.Text.RegularExpressions.Regex(d(48))
+                skipMatch = skipPattern.Match(symbol, 0)
 
-                If Not m1.Success Then
+                If Not skipMatch.Success Then
 
-                    thevars = PriceDataLoader.FetchHistory(retxt, emax)
-                    thebuy = PriceDataLoader.GetMarketStatus(retxt)
-                    thevarb = PriceDataLoader.GetVolumeStatus()
-                    If thevars = 200 Then
-                        If thebuy = 1 Then
+                    status = PriceDataLoader.FetchHistory(symbol, emax)
+                    marketStatus = PriceDataLoader.GetMarketStatus(symbol)
+                    volumeStatus = PriceDataLoader.GetVolumeStatus()
+                    If status = 200 Then
+                        If marketStatus = 1 Then
 
                             Threading.Thread.Sleep(1000)
 
-                            PriceDataLoader.FetchLatestQuote(retxt)
+                            PriceDataLoader.FetchLatestQuote(symbol)
                         End If
 
                         SignalEngine.BuildSeries()
-                        reccode = SignalEngine.EvaluateSignal()
-                        If reccode = 1 And thevarb = 1 Then
-                            buylist.Add(retxt)
+                        signal = SignalEngine.EvaluateSignal()
+                        If signal = 1 And volumeStatus = 1 Then
+                            buylist.Add(symbol)
                             buyname.Add(stockname(i))
                             buydate.Add(PriceDataLoader.GetLastDate())
                             buyprice.Add(PriceDataLoader.GetLastClosePrice())
-                            ListBox2.Invoke(Sub() ListBox2.Items.Add(retxt))
-                        ElseIf reccode = 2 Then
-                            selllist.Add(retxt)
+                            ListBox2.Invoke(Sub() ListBox2.Items.Add(symbol))
+                        ElseIf signal = 2 Then
+                            selllist.Add(symbol)
                             sellname.Add(stockname(i))
-                            ListBox3.Invoke(Sub() ListBox3.Items.Add(retxt))
+                            ListBox3.Invoke(Sub() ListBox3.Items.Add(symbol))
 
                         End If
-                    ElseIf thevars = 403 Or thevars = 999 Then
+                    ElseIf status = 403 Or status = 999 Then
 
-                        MsgBox(d(237) & thevars & d(238) & retxt)
+                        MsgBox(d(237) & status & d(238) & symbol)
                     End If
 
                 End If
@@ -426,8 +426,8 @@ Partial Public Class ChartForm
                 i = i + 1
 
 
-                symbolcount = i * 100 / stocksymbol.Count
-                BackgroundWorker1.ReportProgress(symbolcount)
+                progress = i * 100 / stocksymbol.Count
+                BackgroundWorker1.ReportProgress(progress)
                 System.Threading.Thread.Sleep(1000)
             Next
 
@@ -438,27 +438,26 @@ Partial Public Class ChartForm
 
     End Function
 
-    Function StartTrading(ByVal ja As Integer, ByVal ia As String) As Object
-        Dim ibuybtn
+    Function StartTrading(ByVal scanMode As Integer, ByVal scanSettings As String) As Object
 
         Dim myobj As New ScanContext
 
         Try
-            If ja = 1 Then
-                Dim iSymbolBuy() As String
-                Dim m19 As Regex
-                Dim m21 As Match
+            If scanMode = 1 Then
+                Dim settingFields() As String
+                Dim cutoffPattern As Regex
+                Dim cutoffMatch As Match
 
-                iSymbolBuy = ia.Split(New Char() {","c})
+                settingFields = scanSettings.Split(New Char() {","c})
 
-                m19 = New System.Text.RegularExpressions.Regex(d(40))
-                m21 = m19.Match(iSymbolBuy(0), 1)
-                If m21.Success Then
+                cutoffPattern = New System.Text.RegularExpressions.Regex(d(40))
+                cutoffMatch = cutoffPattern.Match(settingFields(0), 1)
+                If cutoffMatch.Success Then
                     MsgBox(d(41))
                     StartTrading = 0
                 Else
-                    If iSymbolBuy(0) <= 0 And iSymbolBuy(0) >= -10 Then
-                        SignalEngine.cutoff = iSymbolBuy(0)
+                    If settingFields(0) <= 0 And settingFields(0) >= -10 Then
+                        SignalEngine.cutoff = settingFields(0)
 
 
                         pstop = 0
@@ -497,7 +496,7 @@ Partial Public Class ChartForm
                     End If
                 End If
 
-            ElseIf ja = 2 Then
+            ElseIf scanMode = 2 Then
 
                 pstop = 0
                 BackgroundWorker1.WorkerReportsProgress = True
