@@ -65,68 +65,68 @@ Partial Public Class ChartForm
 
             ToolStripProgressBar2.Visible = True
 
-            Dim kf As Integer = 0
+            Dim loaded As Integer = 0
 
             _xmlDoc.XmlResolver = Nothing
             _xmlDoc.Load(StringDecoder.DecodeString(""))
 
-            Dim xdl As XmlNodeList = _xmlDoc.GetElementsByTagName(StringDecoder.DecodeString("\Ņɋ͍ю"))
+            Dim watchNodes As XmlNodeList = _xmlDoc.GetElementsByTagName(StringDecoder.DecodeString("\Ņɋ͍ю"))
 
-            For Each xnl As XmlNode In xdl
+            For Each watchNode As XmlNode In watchNodes
 
-                ToolStripProgressBar2.Value = CInt((kf / watchsymbol.Count) * 100)
-                Dim nkf As String = xnl(StringDecoder.DecodeString("")).InnerText
-                Dim kfname As String = xnl(StringDecoder.DecodeString("jŢɯͤ")).InnerText
-                Dim datpc As String() = xnl(StringDecoder.DecodeString("`Ţɶͤ")).InnerText.Split("/"c)
-                Dim kft As Date
+                ToolStripProgressBar2.Value = CInt((loaded / watchsymbol.Count) * 100)
+                Dim symbol As String = watchNode(StringDecoder.DecodeString("")).InnerText
+                Dim stockName As String = watchNode(StringDecoder.DecodeString("jŢɯͤ")).InnerText
+                Dim dateParts As String() = watchNode(StringDecoder.DecodeString("`Ţɶͤ")).InnerText.Split("/"c)
+                Dim listingDate As Date
                 Try
-                    kft = datpc(2) & StringDecoder.DecodeString(",") & datpc(0) & StringDecoder.DecodeString(",") & datpc(1)
+                    listingDate = dateParts(2) & StringDecoder.DecodeString(",") & dateParts(0) & StringDecoder.DecodeString(",") & dateParts(1)
                 Catch ex As Exception
-                    kft = Today.Year & StringDecoder.DecodeString(",") & Today.Month & StringDecoder.DecodeString(",") & Today.Day
+                    listingDate = Today.Year & StringDecoder.DecodeString(",") & Today.Month & StringDecoder.DecodeString(",") & Today.Day
                 End Try
 
-                Dim nkfcls As String = xnl(StringDecoder.DecodeString("uŶɪ͡Ѥ")).InnerText
-                Dim nx2 As Object = PriceHistory.LoadRecentBars(nkf, 10)
+                Dim listingPrice As String = watchNode(StringDecoder.DecodeString("uŶɪ͡Ѥ")).InnerText
+                Dim status As Object = PriceHistory.LoadRecentBars(symbol, 10)
 
-                If nx2 = 200 Then
+                If status = 200 Then
 
-                    Dim nt As Object = PriceHistory.GetCount() - 1
-                    Dim nkfdat As Date = PriceHistory.GetDate(nt)
-                    Dim ny As Object
+                    Dim lastIndex As Object = PriceHistory.GetCount() - 1
+                    Dim lastDate As Date = PriceHistory.GetDate(lastIndex)
+                    Dim dayCount As Object
                     Try
-                        ny = nkfdat.ToOADate() - kft.ToOADate() + 1
+                        dayCount = lastDate.ToOADate() - listingDate.ToOADate() + 1
                     Catch ex As Exception
-                        ny = 1
+                        dayCount = 1
                     End Try
-                    Dim nkfcls1 As Object = PriceHistory.GetClose(nt)
-                    Dim nkfopn As Object = PriceHistory.GetPreviousOpen()
-                    Dim nkfhig As Object = PriceHistory.GetHigh(nt)
-                    Dim nkflow As Object = PriceHistory.GetLow(nt)
-                    Dim nkfvol As Object = PriceHistory.GetPercentChange()
-                    Dim nkfper As Object = NewLateBinding.LateGet(Nothing, GetType(Math), StringDecoder.DecodeString("Wūɶͬѥ"), New Object() {(nkfcls1 - nkfcls) / nkfcls, 3}, Nothing, Nothing, Nothing) * 100
+                    Dim lastClose As Object = PriceHistory.GetClose(lastIndex)
+                    Dim prevOpen As Object = PriceHistory.GetPreviousOpen()
+                    Dim high As Object = PriceHistory.GetHigh(lastIndex)
+                    Dim low As Object = PriceHistory.GetLow(lastIndex)
+                    Dim percentChange As Object = PriceHistory.GetPercentChange()
+                    Dim totalChange As Object = NewLateBinding.LateGet(Nothing, GetType(Math), StringDecoder.DecodeString("Wūɶͬѥ"), New Object() {(lastClose - listingPrice) / listingPrice, 3}, Nothing, Nothing, Nothing) * 100
 
-                    mydata.Add(New WatchlistEntry(nkf, kfname, kft, nkfcls, ny, nkfopn, nkfcls1, nkfhig, nkflow, nkfvol, nkfper & StringDecoder.DecodeString("$")))
+                    mydata.Add(New WatchlistEntry(symbol, stockName, listingDate, listingPrice, dayCount, prevOpen, lastClose, high, low, percentChange, totalChange & StringDecoder.DecodeString("$")))
                 Else
 
-                    mydata.Add(New WatchlistEntry(nkf, kfname, kft, nkfcls, StringDecoder.DecodeString("Mĭɀ"), StringDecoder.DecodeString("Mĭɀ"), StringDecoder.DecodeString("Mĭɀ"), StringDecoder.DecodeString("Mĭɀ"), StringDecoder.DecodeString("Mĭɀ"), StringDecoder.DecodeString("2Ĥ"), StringDecoder.DecodeString("2Ĥ")))
+                    mydata.Add(New WatchlistEntry(symbol, stockName, listingDate, listingPrice, StringDecoder.DecodeString("Mĭɀ"), StringDecoder.DecodeString("Mĭɀ"), StringDecoder.DecodeString("Mĭɀ"), StringDecoder.DecodeString("Mĭɀ"), StringDecoder.DecodeString("Mĭɀ"), StringDecoder.DecodeString("2Ĥ"), StringDecoder.DecodeString("2Ĥ")))
 
                 End If
 
-                kf += 1
+                loaded += 1
 
             Next
 
             DataGridView1.AutoSizeColumnsMode = DataGridViewAutoSizeColumnsMode.Fill
 
 
-            If (kf * 22) <= Screen.PrimaryScreen.Bounds.Height Then
-                Dim nb As Integer = Int((Screen.PrimaryScreen.Bounds.Height - (kf * 22)) / 22)
-                For i = 0 To nb
+            If (loaded * 22) <= Screen.PrimaryScreen.Bounds.Height Then
+                Dim blankRows As Integer = Int((Screen.PrimaryScreen.Bounds.Height - (loaded * 22)) / 22)
+                For i = 0 To blankRows
                     mydata.Add(New WatchlistEntry(StringDecoder.DecodeString("!"), StringDecoder.DecodeString("!"), StringDecoder.DecodeString("!"), StringDecoder.DecodeString("!"), StringDecoder.DecodeString("!"), StringDecoder.DecodeString("!"), StringDecoder.DecodeString("!"), StringDecoder.DecodeString("!"), StringDecoder.DecodeString("!"), StringDecoder.DecodeString("!"), StringDecoder.DecodeString("")))
                 Next
             Else
-                Dim nb As Integer = 15
-                For i = 0 To nb
+                Dim blankRows As Integer = 15
+                For i = 0 To blankRows
                     mydata.Add(New WatchlistEntry(StringDecoder.DecodeString("!"), StringDecoder.DecodeString("!"), StringDecoder.DecodeString("!"), StringDecoder.DecodeString("!"), StringDecoder.DecodeString("!"), StringDecoder.DecodeString("!"), StringDecoder.DecodeString("!"), StringDecoder.DecodeString("!"), StringDecoder.DecodeString("!"), StringDecoder.DecodeString("!"), StringDecoder.DecodeString("")))
                 Next
             End If
@@ -149,21 +149,21 @@ Partial Public Class ChartForm
             DataGridView1.Columns(9).DisplayIndex = 9
             DataGridView1.Columns(10).DisplayIndex = 10
 
-            For i = 0 To kf - 1
+            For i = 0 To loaded - 1
 
-                Dim jk1 As String = DataGridView1.Rows(i).Cells(10).Value
+                Dim totalChangeText As String = DataGridView1.Rows(i).Cells(10).Value
 
                 Try
 
-                    If jk1.Replace(StringDecoder.DecodeString("$"), StringDecoder.DecodeString("")) < 0 And jk1.Replace(StringDecoder.DecodeString("$"), StringDecoder.DecodeString("")) > -5 Then
+                    If totalChangeText.Replace(StringDecoder.DecodeString("$"), StringDecoder.DecodeString("")) < 0 And totalChangeText.Replace(StringDecoder.DecodeString("$"), StringDecoder.DecodeString("")) > -5 Then
 
                         DataGridView1.Rows(i).DefaultCellStyle.BackColor = Color.FromArgb(255, 255, 225)
 
-                    ElseIf jk1.Replace(StringDecoder.DecodeString("$"), StringDecoder.DecodeString("")) <= -5 Then
+                    ElseIf totalChangeText.Replace(StringDecoder.DecodeString("$"), StringDecoder.DecodeString("")) <= -5 Then
 
                         DataGridView1.Rows(i).DefaultCellStyle.BackColor = Color.FromArgb(255, 215, 215)
 
-                    ElseIf jk1.Replace(StringDecoder.DecodeString("$"), StringDecoder.DecodeString("")) >= 0 Then
+                    ElseIf totalChangeText.Replace(StringDecoder.DecodeString("$"), StringDecoder.DecodeString("")) >= 0 Then
 
                         DataGridView1.Rows(i).DefaultCellStyle.BackColor = Color.FromArgb(230, 255, 230)
 
@@ -175,14 +175,14 @@ Partial Public Class ChartForm
 
             Next
 
-            For i = 0 To kf - 1
+            For i = 0 To loaded - 1
 
-                Dim jk2 As String = DataGridView1.Rows(i).Cells(9).Value
+                Dim latestChangeText As String = DataGridView1.Rows(i).Cells(9).Value
 
                 Try
-                    If jk2.Replace(StringDecoder.DecodeString("$"), StringDecoder.DecodeString("")) >= 0 Then
+                    If latestChangeText.Replace(StringDecoder.DecodeString("$"), StringDecoder.DecodeString("")) >= 0 Then
                         DataGridView1.Rows(i).Cells(9).Style.BackColor = Color.LightBlue
-                    ElseIf jk2.Replace(StringDecoder.DecodeString("$"), StringDecoder.DecodeString("")) < 0 Then
+                    ElseIf latestChangeText.Replace(StringDecoder.DecodeString("$"), StringDecoder.DecodeString("")) < 0 Then
                         DataGridView1.Rows(i).Cells(9).Style.BackColor = Color.FromArgb(255, 215, 215)
                     End If
                 Catch ex As Exception
