@@ -21,57 +21,57 @@ Partial Public Class ChartForm
             DataGridView1.BringToFront()
             Dim n As Integer = 1
             Dim open, close As Object
-            Dim maxopen, minopen As Date
-            Dim pct, gain, ma, mi As Object
+            Dim purchaseDate, sellingDate As Date
+            Dim pct, gain, sharesSold, quantity As Object
             Dim delta As Double
-            Dim negative As Integer = 0
-            Dim money As Integer = 0
+            Dim totalProfit As Integer = 0
+            Dim totalCost As Integer = 0
             Dim v As New List(Of SoldPosition)
 
 
             _xmlDoc.Load("\default..xml")
             Dim nodelist = _xmlDoc.GetElementsByTagName("layout")
 
-            For Each TI As XmlNode In nodelist
+            For Each trade As XmlNode In nodelist
 
-                Dim nn1 As String
-                Dim nn2 As String()
+                Dim dateText As String
+                Dim dateParts As String()
 
-                nn1 = TI("maximum").InnerText
-                nn2 = nn1.Split("/"c)
-                maxopen = (nn2(2) & "," & nn2(0) & "," & nn2(1))
+                dateText = trade("maximum").InnerText
+                dateParts = dateText.Split("/"c)
+                purchaseDate = (dateParts(2) & "," & dateParts(0) & "," & dateParts(1))
 
 
-                nn1 = TI("minimum").InnerText
-                nn2 = nn1.Split("/"c)
-                minopen = (nn2(2) & "," & nn2(0) & "," & nn2(1))
+                dateText = trade("minimum").InnerText
+                dateParts = dateText.Split("/"c)
+                sellingDate = (dateParts(2) & "," & dateParts(0) & "," & dateParts(1))
 
-                delta = minopen.ToOADate - maxopen.ToOADate + 1
-                open = TI("open").InnerText
-                close = TI("close").InnerText
-                ma = TI("max").InnerText
-                mi = TI("min").InnerText
+                delta = sellingDate.ToOADate - purchaseDate.ToOADate + 1
+                open = trade("open").InnerText
+                close = trade("close").InnerText
+                sharesSold = trade("max").InnerText
+                quantity = trade("min").InnerText
 
                 pct = Math.Round(((close - open) / open) * 100, 1)
-                gain = Math.Round((close - open) * ma, 0)
-                negative += gain
-                money += (open * mi)
+                gain = Math.Round((close - open) * sharesSold, 0)
+                totalProfit += gain
+                totalCost += (open * quantity)
 
 
-                v.Add(New SoldPosition(TI("TICKER").InnerText, TI("NAME").InnerText, TI("cl2").InnerText, CStr(open), CStr(mi), TI("cl1").InnerText,
-                      CStr(close), CStr(ma), CStr(delta), CStr(pct & "$"), CStr(gain)))
+                v.Add(New SoldPosition(trade("TICKER").InnerText, trade("NAME").InnerText, trade("cl2").InnerText, CStr(open), CStr(quantity), trade("cl1").InnerText,
+                      CStr(close), CStr(sharesSold), CStr(delta), CStr(pct & "$"), CStr(gain)))
                 n = n + 1
             Next
             DataGridView1.AutoSizeColumnsMode = DataGridViewAutoSizeColumnsMode.Fill
 
-            Dim group As Object
+            Dim blankRows As Object
             If (n * 22 <= System.Windows.Forms.Screen.PrimaryScreen.Bounds.Height) Then
-                group = Int((System.Windows.Forms.Screen.PrimaryScreen.Bounds.Height - n * 22) / 22)
+                blankRows = Int((System.Windows.Forms.Screen.PrimaryScreen.Bounds.Height - n * 22) / 22)
             Else
-                group = 15
+                blankRows = 15
             End If
 
-            For i As Integer = 0 To group
+            For i As Integer = 0 To blankRows
                 v.Add(New SoldPosition("!", "!", "!", "!", "!", "!", "!", "!", "!", "!", "!"))
             Next
             DataGridView1.DataSource = v
@@ -79,9 +79,9 @@ Partial Public Class ChartForm
             DataGridView1.CurrentCell.Selected = False
 
             DataGridView1.Rows(n).Cells(9).Value = ""
-            DataGridView1.Rows(n).Cells(10).Value = CStr(negative)
+            DataGridView1.Rows(n).Cells(10).Value = CStr(totalProfit)
             DataGridView1.Rows(n + 1).Cells(9).Value = "%"
-            DataGridView1.Rows(n + 1).Cells(10).Value = (Math.Round(((negative / money) * 100), 1) & "$")
+            DataGridView1.Rows(n + 1).Cells(10).Value = (Math.Round(((totalProfit / totalCost) * 100), 1) & "$")
 
 
             Dim myfont As New Font("", 8, FontStyle.Bold)
