@@ -455,10 +455,10 @@ Partial Public Class ChartForm
                 ToolStripTextBox1.Text = ""
                 ListBox1.SelectedIndex = foundIndex
             Else
-                Form2.TextBox1.Text = ToolStripTextBox1.Text
-                Form2.exch = ComboBox1.SelectedItem
-                Form2.Show()
-                Form2.BringToFront()
+                SearchForm.TextBox1.Text = ToolStripTextBox1.Text
+                SearchForm.exch = ComboBox1.SelectedItem
+                SearchForm.Show()
+                SearchForm.BringToFront()
             End If
         Catch ex As Exception
             FileClose(1)

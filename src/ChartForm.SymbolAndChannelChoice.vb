@@ -65,8 +65,8 @@ Partial Public Class ChartForm
                     MsgBox(My.Resources.Resemark1, MsgBoxStyle.Information)
                 Else
                     MsgBox(My.Resources.Resemark1, MsgBoxStyle.Information)
-                    Form2.Show()
-                    Form2.TabControl1.SelectTab(3)
+                    SearchForm.Show()
+                    SearchForm.TabControl1.SelectTab(3)
                 End If
             ElseIf answer = MsgBoxResult.No Then
                 Exit Sub
@@ -107,10 +107,10 @@ Partial Public Class ChartForm
                 defaultChannel = elem.Item(My.Resources.PARAMETER_NAME).InnerText
             Next
             If defaultChannel <> My.Resources.s164562 Then
-                Form7.defchannel = defaultChannel
+                ChannelForm.defchannel = defaultChannel
             End If
-            Form7.dbase = My.Resources.DEFAULT
-            Form7.Show()
+            ChannelForm.dbase = My.Resources.DEFAULT
+            ChannelForm.Show()
         Catch ex As Exception
         End Try
     End Sub

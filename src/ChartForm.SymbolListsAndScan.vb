@@ -540,7 +540,7 @@ Partial Public Class ChartForm
 
     Private Sub ShowSettingsForm(ByVal sender As System.Object, ByVal e As System.EventArgs)
         Try
-            Form3.Show()
+            SettingsForm.Show()
         Catch ex As Exception
 
         End Try

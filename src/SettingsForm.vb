@@ -1,6 +1,6 @@
 ''' <summary>
 ''' The settings form that ChartForm shows.
 ''' </summary>
-Public Class Form3
+Public Class SettingsForm
     Inherits System.Windows.Forms.Form
 End Class

@@ -2,7 +2,7 @@
 ''' The search form: ChartForm hands it the text to look for and the exchange, and may open its
 ''' fourth tab.
 ''' </summary>
-Public Class Form2
+Public Class SearchForm
     Inherits System.Windows.Forms.Form
 
     Friend WithEvents TextBox1 As New TextBox()
