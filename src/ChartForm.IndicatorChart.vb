@@ -132,7 +132,7 @@ Partial Public Class ChartForm
 
             Dim s As Integer
             Dim index As Integer
-            Dim t As Integer
+            Dim unavailable As Integer
 
             With XyChartNETCtl
                 Select Case j
@@ -214,7 +214,7 @@ Partial Public Class ChartForm
                         DataArray(s, 8) = v
                         DataArray(s, 9) = MovingAverageCalculator.GetEmaValue(CInt(index + emax))
                         If MovingAverageCalculator.GetMaValue(CInt(index + emax)) = 1.79E+308 Then
-                            t = j
+                            unavailable = j
                             Exit Select
 
                         End If
@@ -225,7 +225,7 @@ Partial Public Class ChartForm
                         DataArray(s, 8) = v
                         DataArray(s, 9) = 0
                         If MovingAverageCalculator.GetDeviationPercent(CInt(index + emax)) = 1.79E+308 Then
-                            t = j
+                            unavailable = j
                             Exit Select
 
                         End If
@@ -236,7 +236,7 @@ Partial Public Class ChartForm
                         DataArray(s, 8) = v
                         DataArray(s, 9) = StochasticOscillator.GetSlowStochastic(CInt(index + emax))
                         If StochasticOscillator.GetFastStochastic(CInt(index + emax)) = 1.79E+308 Then
-                            t = j
+                            unavailable = j
                             Exit Select
 
                         End If
@@ -246,7 +246,7 @@ Partial Public Class ChartForm
                         DataArray(s, 6) = v
                         DataArray(s, 7) = RsiModule.GetRsiAt(CInt(index + emax))
                         If RsiModule.GetRsiAt(CInt(index + emax)) = 1.79E+308 Then
-                            t = j
+                            unavailable = j
                             Exit Select
 
                         End If
@@ -255,7 +255,7 @@ Partial Public Class ChartForm
                         DataArray(s, 6) = v
                         DataArray(s, 7) = AroonCalculator.GetAroonOscillator(CInt(index + emax))
                         If AroonCalculator.GetAroonOscillator(CInt(index + emax)) = 1.79E+308 Then
-                            t = j
+                            unavailable = j
                             Exit Select
 
                         End If
@@ -266,7 +266,7 @@ Partial Public Class ChartForm
                         DataArray(s, 8) = v
                         DataArray(s, 9) = MacdIndicator.GetSignal(CInt(index + emax))
                         If MacdIndicator.GetMacd(CInt(index + emax)) = 1.79E+308 Then
-                            t = j
+                            unavailable = j
                             Exit Select
 
                         End If
@@ -275,7 +275,7 @@ Partial Public Class ChartForm
                         DataArray(s, 6) = v
                         DataArray(s, 7) = MfiIndicator.GetMoneyFlow(CInt(index + emax))
                         If MfiIndicator.GetMoneyFlow(CInt(index + emax)) = 1.79E+308 Then
-                            t = j
+                            unavailable = j
                             Exit Select
 
                         End If
@@ -285,7 +285,7 @@ Partial Public Class ChartForm
                         DataArray(s, 6) = v
                         DataArray(s, 7) = RateOfChangeModule.GetRocAt(CInt(index + emax))
                         If RateOfChangeModule.GetRocAt(CInt(index + emax)) = 1.79E+308 Then
-                            t = j
+                            unavailable = j
                             Exit Select
 
                         End If
@@ -294,7 +294,7 @@ Partial Public Class ChartForm
                         DataArray(s, 6) = v
                         DataArray(s, 7) = ChaikinMoneyFlowCalculator.GetChaikinMoneyFlow(CInt(index + emax))
                         If ChaikinMoneyFlowCalculator.GetChaikinMoneyFlow(CInt(index + emax)) = 1.79E+308 Then
-                            t = j
+                            unavailable = j
                             Exit Select
 
                         End If
@@ -309,7 +309,7 @@ Partial Public Class ChartForm
             Dim prevDate As DateTime = PriceHistory.GetDate(CInt(PriceHistory.GetCount() - 2))
 
             If ((lastDate.ToOADate - prevDate.ToOADate) > 7) Then
-                t = j
+                unavailable = j
             End If
 
             Dim currentfontsize As Double
@@ -320,7 +320,7 @@ Partial Public Class ChartForm
             Dim LabelFont As Font = New Font("Segoe UI", Lfontsz, FontStyle.Bold)
 
             'Check if labels are 'on' as condition
-            If t > 0 Then
+            If unavailable > 0 Then
 
                 Label3.Top = CInt(XyChartNETCtl.Top + (XyChartNETCtl.Height * 0.75))
                 Label3.Text = ""

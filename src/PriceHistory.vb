@@ -40,12 +40,12 @@ Module PriceHistory
 
     Public Function LoadRecentBars(ByVal uri As String, ByVal yearsbefore As Integer)
         Dim responsecode As Integer = 0
-        Dim dbyesr As Date = Date.Today
-        Dim todayoa As Double = dbyesr.ToOADate
-        Dim day As Integer = dbyesr.Day
-        Dim month As Integer = dbyesr.Month - 1
-        Dim year As Integer = dbyesr.Year
-        Dim dayofy As Integer = dbyesr.DayOfYear
+        Dim today As Date = Date.Today
+        Dim todayoa As Double = today.ToOADate
+        Dim day As Integer = today.Day
+        Dim month As Integer = today.Month - 1
+        Dim year As Integer = today.Year
+        Dim dayofy As Integer = today.DayOfYear
         Dim lastyear As Date = Date.FromOADate(todayoa - (period + yearsbefore - 1))
         Dim month2 As Integer = lastyear.Month - 1
         Dim day2 As Integer = lastyear.Day
